@@ -1,0 +1,54 @@
+Partial Public Class MainForm
+	Inherits System.Windows.Forms.Form
+
+	Friend WithEvents MenuItem13 As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuItem15 As System.Windows.Forms.MenuItem
+	Friend WithEvents AboutDialog As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuSourceFile As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuDestFile As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuWorkingDir As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuResultsDir As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuPresetFRB As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuPresetCustom As System.Windows.Forms.MenuItem
+	Friend WithEvents QualifierGo As System.Windows.Forms.Button
+	Friend WithEvents T_QualifierStatus As System.Windows.Forms.TextBox
+	Friend WithEvents MenuVDetails As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuViewSummary As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuViewReport As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuViewSuspects As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuViewLog As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuViewSource As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuViewDest As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuItem11 As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuViewPickList As System.Windows.Forms.MenuItem
+	Friend WithEvents Label4 As System.Windows.Forms.Label
+	Friend WithEvents MenuPresetMajorBank As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuPresetPrintCompatible As System.Windows.Forms.MenuItem
+	Friend WithEvents SourceFile As System.Windows.Forms.Button
+	Friend WithEvents CorrectorGo As System.Windows.Forms.Button
+	Friend WithEvents Label13 As System.Windows.Forms.Label
+	Friend WithEvents DestinationCorrectFile As System.Windows.Forms.Button
+	Friend WithEvents T_CorrectorDest As System.Windows.Forms.TextBox
+	Friend WithEvents Label5 As System.Windows.Forms.Label
+	Friend WithEvents TabOutput As System.Windows.Forms.TabPage
+	Friend WithEvents Label2 As System.Windows.Forms.Label
+	Friend WithEvents B_ConvertImages As System.Windows.Forms.CheckBox
+	Friend WithEvents T_DestRec61Version As System.Windows.Forms.TextBox
+	Friend WithEvents T_SourceRec61Version As System.Windows.Forms.TextBox
+	Friend WithEvents Label19 As System.Windows.Forms.Label
+	Friend WithEvents Label18 As System.Windows.Forms.Label
+	Friend WithEvents Label17 As System.Windows.Forms.Label
+	Friend WithEvents Label16 As System.Windows.Forms.Label
+	Friend WithEvents Label15 As System.Windows.Forms.Label
+	Friend WithEvents C_TIFFByteOrder As System.Windows.Forms.ComboBox
+	Friend WithEvents C_ByteOrder As System.Windows.Forms.ComboBox
+	Friend WithEvents C_Encoding As System.Windows.Forms.ComboBox
+	Friend WithEvents MenuPresetX9 As System.Windows.Forms.MenuItem
+	Friend WithEvents GroupBox1 As System.Windows.Forms.GroupBox
+	Friend WithEvents B_OpCompSize As System.Windows.Forms.CheckBox
+	Friend WithEvents B_OpDimensions As System.Windows.Forms.CheckBox
+	Friend WithEvents MenuHelpContents As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuHelpIndex As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuHelpSearch As System.Windows.Forms.MenuItem
+	Friend WithEvents MenuItem8 As System.Windows.Forms.MenuItem
+End Class
