@@ -8,7 +8,7 @@ Imports MelsaRia.X9Lib
 ''' named: control then returns so the GUI can start.
 ''' </summary>
 Class CommandLineMode
-    Dim x9qobj As X9Lib.IX9qLib
+    Dim x9qobj As MelsaRia.X9Lib.IX9qLib
     Dim VBG As X9Qualifier.vbax9globals
     Dim FIO As X9Qualifier.VBAX9FileIO
 
@@ -194,7 +194,7 @@ Class CommandLineMode
     ''' Only stores the three shared objects. The parameters are ByRef but none is reassigned, so
     ''' the caller's variables are left as they were.
     ''' </summary>
-    Public Sub New(ByRef x9qObject As X9Lib.IX9Lib, ByRef ax9globals As vbax9globals, ByRef vbax9fileIO As VBAX9FileIO)
+    Public Sub New(ByRef x9qObject As MelsaRia.X9Lib.IX9Lib, ByRef ax9globals As vbax9globals, ByRef vbax9fileIO As VBAX9FileIO)
         Me.x9qobj = x9qObject
         Me.VBG = ax9globals
         Me.FIO = vbax9fileIO
@@ -433,14 +433,14 @@ Class CommandLineMode
             Me.x9qobj.VersionDestRecord61 = 1
         End Try
         Try
-            Me.x9qobj.VersionSourceRecord68 = CType(Integer.Parse(Me.cl_T_SourceRec68Version), X9Lib.X9Record68Format)
+            Me.x9qobj.VersionSourceRecord68 = CType(Integer.Parse(Me.cl_T_SourceRec68Version), MelsaRia.X9Lib.X9Record68Format)
         Catch ex As FormatException
-            Me.x9qobj.VersionSourceRecord68 = CType(1, X9Lib.X9Record68Format)
+            Me.x9qobj.VersionSourceRecord68 = CType(1, MelsaRia.X9Lib.X9Record68Format)
         End Try
         Try
-            Me.x9qobj.VersionDestRecord68 = CType(Integer.Parse(Me.cl_T_DestRec68Version), X9Lib.X9Record68Format)
+            Me.x9qobj.VersionDestRecord68 = CType(Integer.Parse(Me.cl_T_DestRec68Version), MelsaRia.X9Lib.X9Record68Format)
         Catch ex As FormatException
-            Me.x9qobj.VersionDestRecord68 = CType(1, X9Lib.X9Record68Format)
+            Me.x9qobj.VersionDestRecord68 = CType(1, MelsaRia.X9Lib.X9Record68Format)
         End Try
 
         ' This MaxImageSize is replaced further down, where the same setting is read again with a
@@ -744,32 +744,32 @@ Class CommandLineMode
         ' Any encoding text other than the exact "EBCDIC" selects 2. The same holds for byte order
         ' with "Intel".
         If Me.cl_C_Encoding = "EBCDIC" Then
-            encode = CType(1, X9Lib.X9CharType)
+            encode = CType(1, MelsaRia.X9Lib.X9CharType)
         Else
-            encode = CType(2, X9Lib.X9CharType)
+            encode = CType(2, MelsaRia.X9Lib.X9CharType)
         End If
 
         If Me.cl_C_ByteOrder = "Intel" Then
-            bytesex = CType(1, X9Lib.X9ByteOrder)
+            bytesex = CType(1, MelsaRia.X9Lib.X9ByteOrder)
         Else
-            bytesex = CType(2, X9Lib.X9ByteOrder)
+            bytesex = CType(2, MelsaRia.X9Lib.X9ByteOrder)
         End If
 
         ' Unlike the main encoding, the type-test encoding and byte order have a third outcome, 0,
         ' for any text other than the two recognized names.
         If Me.cl_C_OpTypeEncoding = "EBCDIC" Then
-            opTypeEncode = CType(1, X9Lib.X9CharType)
+            opTypeEncode = CType(1, MelsaRia.X9Lib.X9CharType)
         ElseIf Me.cl_C_OpTypeEncoding = "ASCII" Then
-            opTypeEncode = CType(2, X9Lib.X9CharType)
+            opTypeEncode = CType(2, MelsaRia.X9Lib.X9CharType)
         Else
-            opTypeEncode = CType(0, X9Lib.X9CharType)
+            opTypeEncode = CType(0, MelsaRia.X9Lib.X9CharType)
         End If
         If Me.cl_C_OpTypeByteOrder = "Intel" Then
-            opTypeBytesex = CType(1, X9Lib.X9ByteOrder)
+            opTypeBytesex = CType(1, MelsaRia.X9Lib.X9ByteOrder)
         ElseIf Me.cl_C_OpTypeByteOrder = "Motorola" Then
-            opTypeBytesex = CType(2, X9Lib.X9ByteOrder)
+            opTypeBytesex = CType(2, MelsaRia.X9Lib.X9ByteOrder)
         Else
-            opTypeBytesex = CType(0, X9Lib.X9ByteOrder)
+            opTypeBytesex = CType(0, MelsaRia.X9Lib.X9ByteOrder)
         End If
 
         Me.x9qobj.SetQATypeParams(opTypeBytesex, opTypeEncode)
@@ -972,7 +972,7 @@ Class CommandLineMode
             actionsource = "Completed successfully."
             Select Case accessfunction
                 Case "CorrectFile" 'This is for the CorrectFile Function for VB
-                    secondaryfunction = Me.x9qobj.ConvertFrom937Ex(InputFilePath, CType(encode, X9Lib.X9CharType), CType(bytesex, X9Lib.X9ByteOrder), CType(CInt(tiffbytesex), X9Lib.X9ByteOrder), CBool(intconvertimgs), CBool(convoption), Me.cl_T_SetInputData, secondaryreport, connecttoextras)
+                    secondaryfunction = Me.x9qobj.ConvertFrom937Ex(InputFilePath, CType(encode, MelsaRia.X9Lib.X9CharType), CType(bytesex, MelsaRia.X9Lib.X9ByteOrder), CType(CInt(tiffbytesex), MelsaRia.X9Lib.X9ByteOrder), CBool(intconvertimgs), CBool(convoption), Me.cl_T_SetInputData, secondaryreport, connecttoextras)
                     ' Any non-zero return counts as failure, because CBool is True for every
                     ' non-zero value.
                     If CBool(secondaryfunction) = False Then
@@ -1021,11 +1021,10 @@ Class CommandLineMode
 
                 Case "TIFFCorrect" '***This is different.
 
-                    ' An empty destination or "*" means the results directory plus the input file
-                    ' name. The two are joined with no separator, so the results directory must
-                    ' end in a backslash. For example, C:\out\ and a.x937 give C:\out\a.x937.
+                    ' An empty destination or "*" means the input file name inside the results
+                    ' directory. For example, C:\out and a.x937 give C:\out\a.x937.
                     If InputDestinationFilePath = "" Or InputDestinationFilePath = "*" Then
-                        TIFFCorrsource = resultscd & System.IO.Path.GetFileName(InputFilePath)
+                        TIFFCorrsource = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
                     Else
                         TIFFCorrsource = InputDestinationFilePath
                     End If
@@ -1043,7 +1042,7 @@ Class CommandLineMode
 
                 Case "TIFFImageCorrect" 'This is for the TIFFImageCorrect function 
                     If InputDestinationFilePath = "" Or InputDestinationFilePath = "*" Then
-                        TIFFCorrsource = resultscd & System.IO.Path.GetFileName(InputFilePath)
+                        TIFFCorrsource = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
                     Else
                         TIFFCorrsource = InputDestinationFilePath
                     End If
@@ -1447,11 +1446,11 @@ Class CommandLineMode
         Me.cl_C_TIFFByteOrder = Me.FIO.s_TIFFByteOrder
         Me.cl_T_RepairMaxImageSize = Me.FIO.s_RepairMaxImageSize
         Me.cl_T_RepairThreshold = Me.FIO.s_RepairThreshold
-        Me.cl_T_DimMinWidth = Me.FIO.s_DimMinHeight
+        Me.cl_T_DimMinWidth = Me.FIO.s_DimMinWidth
         Me.cl_T_DimMaxWidth = Me.FIO.s_DimMaxWidth
         Me.cl_T_DimMinHeight = Me.FIO.s_DimMinHeight
         Me.cl_T_DimMaxHeight = Me.FIO.s_DimMaxHeight
-        Me.cl_T_PCDimMinWidth = Me.FIO.s_PCDimMinHeight
+        Me.cl_T_PCDimMinWidth = Me.FIO.s_PCDimMinWidth
         Me.cl_T_PCDimMaxWidth = Me.FIO.s_PCDimMaxWidth
         Me.cl_T_PCDimMinHeight = Me.FIO.s_PCDimMinHeight
         Me.cl_T_PCDimMaxHeight = Me.FIO.s_PCDimMaxHeight

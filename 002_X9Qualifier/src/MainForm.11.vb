@@ -200,13 +200,13 @@ Partial Public Class MainForm
         End If
 
         ' if no working directory is specified, create a .\images subfolder to work in
-        If g_ax9workingDir.Length = 0 Then
+        If VBG.g_ax9workingDir.Length = 0 Then
             ' The default is written back to the global, so later runs reuse the Images folder
             ' beside this input file.
-            g_ax9workingDir = Path.GetDirectoryName(T_Filename.Text) + "\Images"
+            VBG.g_ax9workingDir = Path.GetDirectoryName(T_Filename.Text) + "\Images"
         End If
         Dim ax9workingDir As String
-        ax9workingDir = g_ax9workingDir
+        ax9workingDir = VBG.g_ax9workingDir
         If ax9workingDir.Length > 0 Then
             Dim irddir As String
             irddir = ax9workingDir
@@ -225,14 +225,14 @@ Partial Public Class MainForm
 
 
         ' if no results directory is specified, create a .\results subfolder to work in
-        If g_ax9resultsDir.Length = 0 Then
+        If VBG.g_ax9resultsDir.Length = 0 Then
             ' The default is written back to the global, so later runs reuse the Results folder
             ' beside this input file.
-            g_ax9resultsDir = Path.GetDirectoryName(T_Filename.Text) + "\Results"
+            VBG.g_ax9resultsDir = Path.GetDirectoryName(T_Filename.Text) + "\Results"
         End If
-        If g_ax9resultsDir.Length > 0 Then
+        If VBG.g_ax9resultsDir.Length > 0 Then
             Dim resultsdir As String
-            resultsdir = g_ax9resultsDir
+            resultsdir = VBG.g_ax9resultsDir
             If Directory.Exists(resultsdir) = False Then
                 Try
                     Directory.CreateDirectory(resultsdir)
@@ -245,7 +245,7 @@ Partial Public Class MainForm
             ' deletes an existing irf file from a previous run of this same X9 input file
             Dim f As String
             Dim fDir As String
-            fDir = g_ax9resultsDir
+            fDir = VBG.g_ax9resultsDir
             f = System.IO.Path.GetFileName(Me.T_Filename.Text)
             f = System.IO.Path.Combine(fDir, f) + ".xml"
             If System.IO.File.Exists(f) = True Then
@@ -483,10 +483,10 @@ Partial Public Class MainForm
         End Try
 
         Dim ax9workingDir2 As String
-        If g_ax9workingDir.Length = 0 Then
+        If VBG.g_ax9workingDir.Length = 0 Then
             ax9workingDir2 = ""
         Else
-            ax9workingDir2 = g_ax9workingDir
+            ax9workingDir2 = VBG.g_ax9workingDir
         End If
 
         ' other parameters for subsequent calls
@@ -543,9 +543,9 @@ Partial Public Class MainForm
         End If
 
         ' copy the strings to the global strings
-        x9qobj.PickFile = g_PickFile
-        x9qobj.ReportFile = g_ReportFile
-        x9qobj.AnalysisFile = g_AnalysisFile
+        x9qobj.PickFile = VBG.g_PickFile
+        x9qobj.ReportFile = VBG.g_ReportFile
+        x9qobj.AnalysisFile = VBG.g_AnalysisFile
 
         'disable running the test again while it is being processed
         QualifierGo.Enabled = False
@@ -811,15 +811,15 @@ Partial Public Class MainForm
             Dim sumfilename As String
             ax9report = sReportText
 
-            If g_ax9resultsDir.Length = 0 Then
-                If g_ax9workingDir.Length = 0 Then
+            If VBG.g_ax9resultsDir.Length = 0 Then
+                If VBG.g_ax9workingDir.Length = 0 Then
                     sresultsdir = Path.GetDirectoryName(T_Filename.Text) + "\Images"
                 Else
-                    sresultsdir = g_ax9workingDir
+                    sresultsdir = VBG.g_ax9workingDir
                 End If
-                g_ax9resultsDir = Path.GetDirectoryName(T_Filename.Text) + "\Results"
+                VBG.g_ax9resultsDir = Path.GetDirectoryName(T_Filename.Text) + "\Results"
             Else
-                sresultsdir = g_ax9resultsDir
+                sresultsdir = VBG.g_ax9resultsDir
             End If
             ' Example: an input of C:\Data\in.x9 with results in C:\Data\Results gives
             ' C:\Data\Results\in.x9.sum.

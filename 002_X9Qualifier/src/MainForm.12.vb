@@ -63,7 +63,7 @@ Partial Public Class MainForm
         End If
 
         g_nActiveOperation = 0
-        x9qobj.ProgressStatus = MelsaRia.X9Lib.X9ProgressStatus.X9ProgressForm
+        x9qobj.ProgressStatus = MelsaRia.X9Lib.X9ProgressStatus.Go
 
         If (T_Filename.Text.Length > 0 And T_CorrectorDest.Text.Length > 0) Then
             If (g_nActiveLicenseFlag = 0) Then

@@ -94,7 +94,7 @@ Partial Public Class MainForm
         End If
 
         g_nActiveOperation = 0
-        x9qobj.ProgressStatus = X9ProgressStatus.Open
+        x9qobj.ProgressStatus = X9ProgressStatus.Go
 
         ' Both names must be filled in. Otherwise the Else branch explains which one is missing
         ' and clears the qualifier, corrector and TIFF results.

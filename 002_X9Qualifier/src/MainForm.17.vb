@@ -48,7 +48,7 @@ Partial Public Class MainForm
         End If
 
         g_nActiveOperation = 0
-        x9qobj.ProgressStatus = X9ProgressStatus.X9PS_None
+        x9qobj.ProgressStatus = X9ProgressStatus.Go
         g_nActiveCorrectorResult = 0
         g_nActiveQualifierResult = 0
         g_nActiveCorrectTIFFResult = 0
@@ -348,7 +348,7 @@ Partial Public Class MainForm
         Dim x9ViewFileSetupDialog As ViewFileSetupDialog
 
         x9ViewFileSetupDialog = New ViewFileSetupDialog
-        x9ViewFileSetupDialog.oViewDialog(VBG)
+        x9ViewFileSetupDialog.setlayenscale(VBG)
 
     End Sub
 

@@ -212,7 +212,7 @@ Partial Public Class MainForm
 
                 ' The status is cleared before the dialog opens, so a value left from an earlier
                 ' run is not read as a cancel.
-                x9qobj.ProgressStatus = X9ProgressStatus.psNone
+                x9qobj.ProgressStatus = X9ProgressStatus.Go
                 Dim nDLLHandle As IntPtr = Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
                 x9qobj.StartProgressDialog(Me.Handle, CInt(nDLLHandle), "Format Analyzer Progress")
 
@@ -485,7 +485,7 @@ Partial Public Class MainForm
                 x9DestCmd.FileName = strX9qExe
                 x9DestCmd.UseShellExecute = True
 
-                x9qobj.ProgressStatus = X9ProgressStatus.psNone
+                x9qobj.ProgressStatus = X9ProgressStatus.Go
                 Dim nDLLHandle As IntPtr = Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
                 x9qobj.StartProgressDialog(Me.Handle, CInt(nDLLHandle), "Format Analyzer Progress")
 
@@ -594,7 +594,7 @@ Partial Public Class MainForm
             ' The catch stops the progress dialog and resets the status so the fallback path in
             ' the caller can start its own dialog cleanly.
             x9qobj.StopProgressDialog()
-            x9qobj.ProgressStatus = X9ProgressStatus.psNone
+            x9qobj.ProgressStatus = X9ProgressStatus.Go
             strLogMessage = "Unable to instantiate the X9Cmd: " + e.Message + " "
             x9qobj.LogMessage(strLogMessage)
         End Try

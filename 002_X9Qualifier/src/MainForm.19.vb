@@ -134,7 +134,7 @@ Partial Public Class MainForm
         g_nActiveOperation = 0
         ' The status box and library progress are reset before any check, so a rejected request
         ' leaves a blank status.
-        x9qobj.ProgressStatus = X9ProgressStatus.kodsIdle
+        x9qobj.ProgressStatus = X9ProgressStatus.Go
         Me.T_QualifierStatus.Text = ""
         Me.T_QualifierStatus.BackColor = System.Drawing.Color.White
         Me.T_QualifierStatus.ForeColor = System.Drawing.Color.Black

@@ -66,7 +66,7 @@ Partial Public Class MainForm
         End If
 
         g_nActiveOperation = 0
-        x9qobj.ProgressStatus = X9Lib.X9ProgressStatus.stIdle
+        x9qobj.ProgressStatus = X9Lib.X9ProgressStatus.Go
         ' An empty source or destination also clears every result flag and the status box. Any
         ' later correction then needs a new qualifier run.
         If (T_Filename.Text.Length = 0 Or T_CorrectMicrDest.Text.Length = 0) Then

@@ -16,7 +16,9 @@ Partial Public Class MainForm
     Public Shared Sub Main()
         System.Windows.Forms.Application.EnableVisualStyles()
         SetThemeAppProperties(CType(-8, ThemeAppProperties))
-        System.Windows.Forms.Application.Run(New MainForm)
+        ' The running form is the default instance, so code that writes MainForm's members (the
+        ' TIFF folder run's Cancel, ProgressReport) reaches this form.
+        System.Windows.Forms.Application.Run(My.Forms.MainForm)
     End Sub
 
     Public Sub New()

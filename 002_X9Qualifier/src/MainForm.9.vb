@@ -63,11 +63,11 @@ Partial Public Class MainForm
         ' This is an exact string match, so only "Intel" or "Motorola" select a byte order. Any
         ' other text, including empty, checks Unspecified. All three buttons are set explicitly so
         ' exactly one ends up checked.
-        If s_OpTypeByteOrder = "Intel" Then
+        If FIO.s_OpTypeByteOrder = "Intel" Then
             Me.FBO_Unspecified.Checked = False
             Me.FBO_Intel.Checked = True
             Me.FBO_Motorola.Checked = False
-        ElseIf s_OpTypeByteOrder = "Motorola" Then
+        ElseIf FIO.s_OpTypeByteOrder = "Motorola" Then
             Me.FBO_Unspecified.Checked = False
             Me.FBO_Intel.Checked = False
             Me.FBO_Motorola.Checked = True
@@ -78,11 +78,11 @@ Partial Public Class MainForm
         End If
         ' This follows the byte-order pattern: only "ASCII" or "EBCDIC" pick an encoding, and
         ' anything else checks Unspecified.
-        If s_OpTypeEncoding = "ASCII" Then
+        If FIO.s_OpTypeEncoding = "ASCII" Then
             Me.FCT_Unspecified.Checked = False
             Me.FCT_ASCII.Checked = True
             Me.FCT_EBCDIC.Checked = False
-        ElseIf s_OpTypeEncoding = "EBCDIC" Then
+        ElseIf FIO.s_OpTypeEncoding = "EBCDIC" Then
             Me.FCT_Unspecified.Checked = False
             Me.FCT_ASCII.Checked = False
             Me.FCT_EBCDIC.Checked = True
@@ -136,182 +136,182 @@ Partial Public Class MainForm
         VBG.g_strTextViewer = FIO.s_txtViewer
         ' Flags are stored as text. Only the exact value "Yes" checks the box, and anything else
         ' (empty, "No" or other spellings) leaves it unchecked.
-        If s_DepositSlipAsPCSize = "Yes" Then
+        If FIO.s_DepositSlipAsPCSize = "Yes" Then
             Me.B_DepositSlipAsPCSize.Checked = True
         Else
             Me.B_DepositSlipAsPCSize.Checked = False
         End If
-        If s_TestAllItems = "Yes" Then
+        If FIO.s_TestAllItems = "Yes" Then
             Me.B_TestAllItems.Checked = True
         Else
             Me.B_TestAllItems.Checked = False
         End If
-        If s_TestMicrUpsideDown = "Yes" Then
+        If FIO.s_TestMicrUpsideDown = "Yes" Then
             Me.B_TestMicrUpsideDown.Checked = True
         Else
             Me.B_TestMicrUpsideDown.Checked = False
         End If
-        If s_OpValidEOFB = "Yes" Then
+        If FIO.s_OpValidEOFB = "Yes" Then
             Me.B_OpValidEOFB.Checked = True
         Else
             Me.B_OpValidEOFB.Checked = False
         End If
-        If s_OpCompG4 = "Yes" Then
+        If FIO.s_OpCompG4 = "Yes" Then
             Me.B_OpCompG4.Checked = True
         Else
             Me.B_OpCompG4.Checked = False
         End If
-        If s_OpCompSize = "Yes" Then
+        If FIO.s_OpCompSize = "Yes" Then
             Me.B_OpCompSize.Checked = True
         Else
             Me.B_OpCompSize.Checked = False
         End If
-        If s_OpDimensions = "Yes" Then
+        If FIO.s_OpDimensions = "Yes" Then
             Me.B_OpDimensions.Checked = True
         Else
             Me.B_OpDimensions.Checked = False
         End If
-        If s_OpDecompression = "Yes" Then
+        If FIO.s_OpDecompression = "Yes" Then
             Me.B_OpDecompression.Checked = True
         Else
             Me.B_OpDecompression.Checked = False
         End If
-        If s_OpDarkness = "Yes" Then
+        If FIO.s_OpDarkness = "Yes" Then
             Me.B_OpImageDarkness.Checked = True
         Else
             Me.B_OpImageDarkness.Checked = False
         End If
-        If s_OpSpotNoise = "Yes" Then
+        If FIO.s_OpSpotNoise = "Yes" Then
             Me.B_OpSpotNoise.Checked = True
         Else
             Me.B_OpSpotNoise.Checked = False
         End If
-        If s_OpImageSkew = "Yes" Then
+        If FIO.s_OpImageSkew = "Yes" Then
             Me.B_OpImageSkew.Checked = True
         Else
             Me.B_OpImageSkew.Checked = False
         End If
-        If s_OpCorners = "Yes" Then
+        If FIO.s_OpCorners = "Yes" Then
             Me.B_OpCorners.Checked = True
         Else
             Me.B_OpCorners.Checked = False
         End If
-        If s_OpMICRMismatch = "Yes" Then
+        If FIO.s_OpMICRMismatch = "Yes" Then
             Me.B_OpMICRMismatch.Checked = True
         Else
             Me.B_OpMICRMismatch.Checked = False
         End If
-        If s_OpIRDMicrMismatch = "Yes" Then
+        If FIO.s_OpIRDMicrMismatch = "Yes" Then
             Me.B_OpIRDMicrMismatch.Checked = True
         Else
             Me.B_OpIRDMicrMismatch.Checked = False
         End If
-        If s_OpResolution = "Yes" Then
+        If FIO.s_OpResolution = "Yes" Then
             Me.B_OpResolution.Checked = True
         Else
             Me.B_OpResolution.Checked = False
         End If
-        If s_OpBW = "Yes" Then
+        If FIO.s_OpBW = "Yes" Then
             Me.B_OpBW.Checked = True
         Else
             Me.B_OpBW.Checked = False
         End If
-        If s_OpMissingImage = "Yes" Then
+        If FIO.s_OpMissingImage = "Yes" Then
             Me.B_OpMissingImage.Checked = True
         Else
             Me.B_OpMissingImage.Checked = False
         End If
-        If s_OpNotTIFF = "Yes" Then
+        If FIO.s_OpNotTIFF = "Yes" Then
             Me.B_OpNotTIFF.Checked = True
         Else
             Me.B_OpNotTIFF.Checked = False
         End If
-        If s_OpWrongDataType = "Yes" Then
+        If FIO.s_OpWrongDataType = "Yes" Then
             Me.B_OpWrongDataType.Checked = True
         Else
             Me.B_OpWrongDataType.Checked = False
         End If
-        If s_OpDataMismatch = "Yes" Then
+        If FIO.s_OpDataMismatch = "Yes" Then
             Me.B_OpDataMismatch.Checked = True
         Else
             Me.B_OpDataMismatch.Checked = False
         End If
-        If s_OpOrientation = "Yes" Then
+        If FIO.s_OpOrientation = "Yes" Then
             Me.B_OpOrientation.Checked = True
         Else
             Me.B_OpOrientation.Checked = False
         End If
-        If s_OpMultipleStrips = "Yes" Then
+        If FIO.s_OpMultipleStrips = "Yes" Then
             Me.B_OpMultipleStrips.Checked = True
         Else
             Me.B_OpMultipleStrips.Checked = False
         End If
-        If s_OpX937Format = "Yes" Then
+        If FIO.s_OpX937Format = "Yes" Then
             Me.B_OpX937Format.Checked = True
         Else
             Me.B_OpX937Format.Checked = False
         End If
-        If s_OpRes200dpi = "Yes" Then
+        If FIO.s_OpRes200dpi = "Yes" Then
             Me.B_OpRes200dpi.Checked = True
         Else
             Me.B_OpRes200dpi.Checked = False
         End If
-        If s_OpFillOrder = "Yes" Then
+        If FIO.s_OpFillOrder = "Yes" Then
             Me.B_OpFillOrder.Checked = True
         Else
             Me.B_OpFillOrder.Checked = False
         End If
-        If s_OpPhotoInterp = "Yes" Then
+        If FIO.s_OpPhotoInterp = "Yes" Then
             Me.B_OpPhotoInterp.Checked = True
         Else
             Me.B_OpPhotoInterp.Checked = False
         End If
-        If s_OpEndianDir = "Yes" Then
+        If FIO.s_OpEndianDir = "Yes" Then
             Me.B_OpEndianDir.Checked = True
         Else
             Me.B_OpEndianDir.Checked = False
         End If
-        If s_OpMissingTags = "Yes" Then
+        If FIO.s_OpMissingTags = "Yes" Then
             Me.B_OpMissingTags.Checked = True
         Else
             Me.B_OpMissingTags.Checked = False
         End If
-        If s_OPTIFFOptions = "Yes" Then
+        If FIO.s_OPTIFFOptions = "Yes" Then
             Me.B_OPTIFFOptions.Checked = True
         Else
             Me.B_OPTIFFOptions.Checked = False
         End If
-        If s_OpSubFile = "Yes" Then
+        If FIO.s_OpSubFile = "Yes" Then
             Me.B_OpSubFile.Checked = True
         Else
             Me.B_OpSubFile.Checked = False
         End If
-        If s_OpPrivateTags = "Yes" Then
+        If FIO.s_OpPrivateTags = "Yes" Then
             Me.B_OpPrivateTags.Checked = True
         Else
             Me.B_OpPrivateTags.Checked = False
         End If
-        If s_OpPrintReady = "Yes" Then
+        If FIO.s_OpPrintReady = "Yes" Then
             Me.B_OpPrintReady.Checked = True
         Else
             Me.B_OpPrintReady.Checked = False
         End If
-        If s_OpBalance = "Yes" Then
+        If FIO.s_OpBalance = "Yes" Then
             Me.B_OpBalance.Checked = True
         Else
             Me.B_OpBalance.Checked = False
         End If
-        If s_OpType = "Yes" Then
+        If FIO.s_OpType = "Yes" Then
             Me.B_OpType.Checked = True
         Else
             Me.B_OpType.Checked = False
         End If
-        If s_OpBadChars = "Yes" Then
+        If FIO.s_OpBadChars = "Yes" Then
             Me.B_OpBadChars.Checked = True
         Else
             Me.B_OpBadChars.Checked = False
         End If
-        If s_CB_OpenAnalysis = "Yes" Then
+        If FIO.s_CB_OpenAnalysis = "Yes" Then
             Me.CB_OpenAnalysis.Checked = True
         Else
             Me.CB_OpenAnalysis.Checked = False
@@ -319,22 +319,22 @@ Partial Public Class MainForm
         Me.T_TIFFCorrectorSource.Text = FIO.s_T_TIFFCorrectorSource
         Me.T_TIFFCorrectorDest.Text = FIO.s_T_TIFFCorrectorDest
         Me.C_AnalyzerICLFormat.Text = FIO.s_C_AnalyzerICLFormat
-        If s_ConvertImages = "Yes" Then
+        If FIO.s_ConvertImages = "Yes" Then
             Me.B_ConvertImages.Checked = True
         Else
             Me.B_ConvertImages.Checked = False
         End If
-        If s_RepairImages = "Yes" Then
+        If FIO.s_RepairImages = "Yes" Then
             Me.B_RepairImages.Checked = True
         Else
             Me.B_RepairImages.Checked = False
         End If
-        If s_TIFFCorrectSingleFile = "Yes" Then
+        If FIO.s_TIFFCorrectSingleFile = "Yes" Then
             Me.B_TIFFCorrectSingleFile.Checked = True
         Else
             Me.B_TIFFCorrectSingleFile.Checked = False
         End If
-        If s_TIFFCorrectRepairImages = "Yes" Then
+        If FIO.s_TIFFCorrectRepairImages = "Yes" Then
             Me.B_TIFFCorrectRepairImages.Checked = True
         Else
             Me.B_TIFFCorrectRepairImages.Checked = False
@@ -410,149 +410,149 @@ Partial Public Class MainForm
 		' Each saved "Yes"/other string becomes a Boolean, and only exactly "Yes" yields True.
 		' These lists match the GUI loader's pattern but are maintained separately, so adding a
 		' new option means editing both methods.
-		If s_DepositSlipAsPCSize = "Yes" Then
+		If FIO.s_DepositSlipAsPCSize = "Yes" Then
 			CLM.cl_B_DepositSlipAsPCSize = True
 		Else
 			CLM.cl_B_DepositSlipAsPCSize = False
 		End If
-		If s_TestAllItems = "Yes" Then
+		If FIO.s_TestAllItems = "Yes" Then
 			CLM.cl_B_TestAllItems = True
 		Else
 			CLM.cl_B_TestAllItems = False
 		End If
-		If s_TestMicrUpsideDown = "Yes" Then
+		If FIO.s_TestMicrUpsideDown = "Yes" Then
 			CLM.cl_B_TestMicrUpsideDown = True
 		Else
 			CLM.cl_B_TestMicrUpsideDown = False
 		End If
-		If s_OpValidEOFB = "Yes" Then
+		If FIO.s_OpValidEOFB = "Yes" Then
 			CLM.cl_B_OpValidEOFB = True
 		Else
 			CLM.cl_B_OpValidEOFB = False
 		End If
-		If s_OpCompG4 = "Yes" Then
+		If FIO.s_OpCompG4 = "Yes" Then
 			CLM.cl_B_OpCompG4 = True
 		Else
 			CLM.cl_B_OpCompG4 = False
 		End If
-		If s_OpCompSize = "Yes" Then
+		If FIO.s_OpCompSize = "Yes" Then
 			CLM.cl_B_OpCompSize = True
 		Else
 			CLM.cl_B_OpCompSize = False
 		End If
 
-		If s_OpDimensions = "Yes" Then
+		If FIO.s_OpDimensions = "Yes" Then
 			CLM.cl_B_OpDimensions = True
 		Else
 			CLM.cl_B_OpDimensions = False
 		End If
-		If s_OpDecompression = "Yes" Then
+		If FIO.s_OpDecompression = "Yes" Then
 			CLM.cl_B_OpDecompression = True
 		Else
 			CLM.cl_B_OpDecompression = False
 		End If
-		If s_OpDarkness = "Yes" Then
+		If FIO.s_OpDarkness = "Yes" Then
 			CLM.cl_B_OpDarkness = True
 		Else
 			CLM.cl_B_OpDarkness = False
 		End If
-		If s_OpSpotNoise = "Yes" Then
+		If FIO.s_OpSpotNoise = "Yes" Then
 			CLM.cl_B_OpSpotNoise = True
 		Else
 			CLM.cl_B_OpSpotNoise = False
 		End If
-		If s_OpImageSkew = "Yes" Then
+		If FIO.s_OpImageSkew = "Yes" Then
 			CLM.cl_B_OpImageSkew = True
 		Else
 			CLM.cl_B_OpImageSkew = False
 		End If
-		If s_OpCorners = "Yes" Then
+		If FIO.s_OpCorners = "Yes" Then
 			CLM.cl_B_OpCorners = True
 		Else
 			CLM.cl_B_OpCorners = False
 		End If
-		If s_OpMICRMismatch = "Yes" Then
+		If FIO.s_OpMICRMismatch = "Yes" Then
 			CLM.cl_B_OpMICRMismatch = True
 		Else
 			CLM.cl_B_OpMICRMismatch = False
 		End If
-		If s_OpIRDMicrMismatch = "Yes" Then
+		If FIO.s_OpIRDMicrMismatch = "Yes" Then
 			CLM.cl_B_OpIRDMicrMismatch = True
 		Else
 			CLM.cl_B_OpIRDMicrMismatch = False
 		End If
-		If s_OpResolution = "Yes" Then
+		If FIO.s_OpResolution = "Yes" Then
 			CLM.cl_B_OpResolution = True
 		Else
 			CLM.cl_B_OpResolution = False
 		End If
-		If s_OpBW = "Yes" Then
+		If FIO.s_OpBW = "Yes" Then
 			CLM.cl_B_OpBW = True
 		Else
 			CLM.cl_B_OpBW = False
 		End If
 
-		If s_OpRes200dpi = "Yes" Then
+		If FIO.s_OpRes200dpi = "Yes" Then
 			CLM.cl_B_OpRes200dpi = True
 		Else
 			CLM.cl_B_OpRes200dpi = False
 		End If
-		If s_OpFillOrder = "Yes" Then
+		If FIO.s_OpFillOrder = "Yes" Then
 			CLM.cl_B_OpFillOrder = True
 		Else
 			CLM.cl_B_OpFillOrder = False
 		End If
-		If s_OpPhotoInterp = "Yes" Then
+		If FIO.s_OpPhotoInterp = "Yes" Then
 			CLM.cl_B_OpPhotoInterp = True
 		Else
 			CLM.cl_B_OpPhotoInterp = False
 		End If
-		If s_OpEndianDir = "Yes" Then
+		If FIO.s_OpEndianDir = "Yes" Then
 			CLM.cl_B_OpEndianDir = True
 		Else
 			CLM.cl_B_OpEndianDir = False
 		End If
-		If s_OpMissingTags = "Yes" Then
+		If FIO.s_OpMissingTags = "Yes" Then
 			CLM.cl_B_OpMissingTags = True
 		Else
 			CLM.cl_B_OpMissingTags = False
 		End If
-		If s_OPTIFFOptions = "Yes" Then
+		If FIO.s_OPTIFFOptions = "Yes" Then
 			CLM.cl_B_OPTIFFOptions = True
 		Else
 			CLM.cl_B_OPTIFFOptions = False
 		End If
-		If s_OpSubFile = "Yes" Then
+		If FIO.s_OpSubFile = "Yes" Then
 			CLM.cl_B_OpSubFile = True
 		Else
 			CLM.cl_B_OpSubFile = False
 		End If
-		If s_OpPrivateTags = "Yes" Then
+		If FIO.s_OpPrivateTags = "Yes" Then
 			CLM.cl_B_OpPrivateTags = True
 		Else
 			CLM.cl_B_OpPrivateTags = False
 		End If
-		If s_OpPrintReady = "Yes" Then
+		If FIO.s_OpPrintReady = "Yes" Then
 			CLM.cl_B_OpPrintReady = True
 		Else
 			CLM.cl_B_OpPrintReady = False
 		End If
-		If s_OpBalance = "Yes" Then
+		If FIO.s_OpBalance = "Yes" Then
 			CLM.cl_B_OpBalance = True
 		Else
 			CLM.cl_B_OpBalance = False
 		End If
-		If s_OpType = "Yes" Then
+		If FIO.s_OpType = "Yes" Then
 			CLM.cl_B_OpType = True
 		Else
 			CLM.cl_B_OpType = False
 		End If
-		If s_OpBadChars = "Yes" Then
+		If FIO.s_OpBadChars = "Yes" Then
 			CLM.cl_B_OpBadChars = True
 		Else
 			CLM.cl_B_OpBadChars = False
 		End If
-		If s_CB_OpenAnalysis = "Yes" Then
+		If FIO.s_CB_OpenAnalysis = "Yes" Then
 			CLM.cl_CB_OpenAnalysis = True
 		Else
 			CLM.cl_CB_OpenAnalysis = False
@@ -560,28 +560,28 @@ Partial Public Class MainForm
 		CLM.cl_T_TIFFCorrectorSource = FIO.s_T_TIFFCorrectorSource
 		CLM.cl_T_TIFFCorrectorDest = FIO.s_T_TIFFCorrectorDest
 		CLM.cl_C_AnalyzerICLFormat = FIO.s_C_AnalyzerICLFormat
-		If s_ConvertImages = "Yes" Then
+		If FIO.s_ConvertImages = "Yes" Then
 			CLM.cl_B_ConvertImages = True
 		Else
 			CLM.cl_B_ConvertImages = False
 		End If
-		If s_RepairImages = "Yes" Then
+		If FIO.s_RepairImages = "Yes" Then
 			CLM.cl_B_RepairImages = True
 		Else
 			CLM.cl_B_RepairImages = False
 		End If
-		If s_TIFFCorrectSingleFile = "Yes" Then
+		If FIO.s_TIFFCorrectSingleFile = "Yes" Then
 			CLM.cl_B_TIFFCorrectSingleFile = True
 		Else
 			CLM.cl_B_TIFFCorrectSingleFile = False
 		End If
-		If s_TIFFCorrectRepairImages = "Yes" Then
+		If FIO.s_TIFFCorrectRepairImages = "Yes" Then
 			CLM.cl_B_TIFFCorrectRepairImages = True
 		Else
 			CLM.cl_B_TIFFCorrectRepairImages = False
 		End If
 
-		If s_ConvertNonABAtoCredit = "Yes" Then
+		If FIO.s_ConvertNonABAtoCredit = "Yes" Then
 			CLM.cl_B_ConvertNonABAtoCredit = True
 		Else
 			CLM.cl_B_ConvertNonABAtoCredit = False

@@ -31,11 +31,11 @@ Public Class ProgressDialog
         Application.DoEvents()
         ' bCancel is never reset, so every later call reports cancel.
         If bCancel Then
-            x9qobj.ProgressStatus = X9ProgressStatus.CancelOperation
-            Return X9ProgressStatus.CancelOperation
+            x9qobj.ProgressStatus = X9ProgressStatus.Stop
+            Return X9ProgressStatus.Stop
         End If
-        x9qobj.ProgressStatus = X9ProgressStatus.ContinueOperation
-        Return X9ProgressStatus.ContinueOperation
+        x9qobj.ProgressStatus = X9ProgressStatus.Go
+        Return X9ProgressStatus.Go
     End Function
 
     Private Sub B_Cancel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B_Cancel.Click

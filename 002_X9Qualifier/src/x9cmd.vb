@@ -12,12 +12,6 @@ Public Class x9cmd
     Private x9qobj As MelsaRia.X9Lib.IX9qLib
     Private m_nStatus As Integer
     Public Const MAXCOMMANDLINEARGS As Integer = 20
-    Private m_ApplicationName As String
-    Private m_INIFileDirectory As String
-    Private m_FileMenu As System.Windows.Forms.Menu
-    Private m_NumEntries As Integer
-    Private m_FileNames As Collection
-    Private m_MenuItems As Collection
     Private mySettings As x9View.Settings
     Private logItems As List(Of x9View.AnalyzeLogItem)
     Private ordered As List(Of x9View.LogColumn)
@@ -47,7 +41,7 @@ Public Class x9cmd
         vargs = System.Environment.GetCommandLineArgs()
 
         x9qobj = x9qCOMobj
-        x9qobj.ProgressStatus = MelsaRia.X9Lib.X9ProgressStatus.eProgressInactive
+        x9qobj.ProgressStatus = MelsaRia.X9Lib.X9ProgressStatus.Go
 
         m_hInstance = hInstance
         m_hWnd = hWnd
@@ -310,23 +304,6 @@ SkipCommands:
         nStatus = (m_nStatus)
 
     End Sub
-    Private Sub LoadPresetsList()
-
-        Dim st As String = ""
-        Dim i As Integer
-
-        ' Reads FileName1 through FileName<m_NumEntries> from the registry and skips empty ones.
-        ' Each name is its own key, so a repeat makes Collection.Add throw. m_FileNames must
-        ' already exist.
-        For i = 1 To m_NumEntries
-            st = GetSetting(m_ApplicationName, "PresetsList", "FileName" & CStr(i), "")
-            If st.Length > 0 Then
-                m_FileNames.Add(st, st)
-            End If
-        Next i
-
-
-    End Sub
     ''' <summary>
     ''' Collects each message reported by ImageFile for the CSV written in Open.
     ''' </summary>
@@ -513,4 +490,4 @@ SkipCommands:
     End Function
 End Class
 
-Delegate Function ProgressCallBack(ByVal nTotalItems As Integer, ByVal nCurrentItems As Integer) As Integer
+Public Delegate Function ProgressCallBack(ByVal nTotalItems As Integer, ByVal nCurrentItems As Integer) As Integer
