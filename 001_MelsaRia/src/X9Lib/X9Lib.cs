@@ -5,7 +5,6 @@ using System.Runtime.InteropServices;
 using System.Text;
 using System.Windows.Forms;
 
-using MelsaRia.Im;
 using MelsaRia.Tools;
 using MelsaRia.Licensing;
 
@@ -3053,7 +3052,7 @@ namespace MelsaRia.X9Lib
                 param.bConvertImages = false;
                 param.eTiffOutput = X9TiffType.SingleImageTiff;
                 LogX9Parameters(fileName, param);
-                result = (X9Result)oNative.ax9Read937WriteMal(fileName, ref param);
+                result = (X9Result)oNative.ax9ReadMalWrite937(fileName, ref param);
             }
             catch (Exception ex)
             {
@@ -3981,6 +3980,8 @@ namespace MelsaRia.X9Lib
             Finish(fileName, ref result);
             return result;
         }
+
+        private Images Images => new Images(this);
 
         /// <summary>
         /// The result is logged against DestinationFile because there is no single input file.

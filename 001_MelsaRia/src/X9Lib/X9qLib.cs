@@ -8,10 +8,11 @@ namespace MelsaRia.X9Lib
         private AmpLib.AmpLibAnyCpu oAmpLib = new AmpLib.AmpLibAnyCpu();
 
         /// <summary>
-        /// Quality defaults are not set here; x9qInit assigns them.
+        /// The quality defaults are assigned by x9qInit.
         /// </summary>
         public X9qLib()
         {
+            x9qInit();
         }
     }
 }
