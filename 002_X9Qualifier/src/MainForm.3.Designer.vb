@@ -24,7 +24,6 @@ Partial Public Class MainForm
         Me.TestTab.Controls.Add(Me.Label4)
         Me.TestTab.Controls.Add(Me.QualifierGo)
         Me.TestTab.ForeColor = System.Drawing.SystemColors.ControlText
-        Me.TestTab.ImageKey = "(none)"
         Me.TestTab.Location = New System.Drawing.Point(44, 4)
         Me.TestTab.Name = "TestTab"
         Me.TestTab.Padding = New System.Windows.Forms.Padding(3)
