@@ -1,12 +1,13 @@
 Imports System.IO
 Imports System.Text
-Imports System.Text.RegularExpressions
 Imports Xunit
 
 ''' <summary>
 ''' The command-line start: X9Qualifier &lt;function&gt; [source [destination]] -i &lt;ini&gt;.
 ''' </summary>
 Public Class CommandLineTests
+    Implements IDisposable
+
     Private ReadOnly m_strHome As String = NewHome()
     Private ReadOnly m_strWork As String = Path.Combine(m_strHome, "work")
     Private ReadOnly m_strResults As String = Path.Combine(m_strHome, "results")
@@ -15,7 +16,11 @@ Public Class CommandLineTests
     Public Sub New()
         Directory.CreateDirectory(m_strWork)
         Directory.CreateDirectory(m_strResults)
-        File.WriteAllLines(m_strINI, {"[X9Qualifier]", "WorkingDirectory=" & m_strWork, "ResultsDirectory=" & m_strResults, "OpX937Format=Yes"})
+        File.WriteAllLines(m_strINI, {"[X9Qualifier]", "WorkingDirectory=" & m_strWork, "ResultsDirectory=" & m_strResults, "OpX937Format=Yes", "OpBalance=Yes"})
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(m_strHome, True)
     End Sub
 
     <Fact>
@@ -24,20 +29,16 @@ Public Class CommandLineTests
     End Sub
 
     ''' <summary>
-    ''' The function's result is both logged and the exit code, whatever the engine answers.
+    ''' The Balance test named in the INI reaches the engine; its result (152, not balanced) is
+    ''' logged and is the exit code.
     ''' </summary>
     <Fact>
-    Public Sub TestFileRunsTheFunctionAndExitsWithItsResult()
+    Public Sub TestFileRunsTheTestsOfTheSettingsAndExitsWithTheResult()
         Dim strSource As String = Path.Combine(m_strHome, "day1.x937")
         WriteX9File(strSource)
 
-        Dim nExit As Integer = RunProgram(m_strHome, {}, "TestFile", strSource, "-i", m_strINI)
-
-        Dim strLog As String = ReadLog(m_strHome)
-        Assert.Contains("TestFile Report", strLog)
-        Dim oCode As Match = Regex.Match(strLog, "(?:error|Error) = (\d+)")
-        Assert.Equal(If(oCode.Success, CInt(oCode.Groups(1).Value) And 255, 0), nExit)
-        Assert.NotEqual(5000 And 255, nExit)
+        Assert.Equal(152, RunProgram(m_strHome, {}, "TestFile", strSource, "-i", m_strINI))
+        Assert.Contains("Fail - file is not balanced.", ReadLog(m_strHome))
     End Sub
 
     <Fact>
@@ -69,7 +70,8 @@ Public Class CommandLineTests
     End Sub
 
     ''' <summary>
-    ''' A small X9.37 file (ASCII, lengths big-endian): one cash letter, one bundle, one $10.00 item.
+    ''' A small X9.37 file (ASCII, lengths big-endian): one cash letter, one bundle, one $10.00 item;
+    ''' the bundle control says $99.99.
     ''' </summary>
     Private Shared Sub WriteX9File(ByVal strPath As String)
         Dim aRecords() As String = {
@@ -77,7 +79,7 @@ Public Class CommandLineTests
             "10" & "01" & "123456780" & "987654321" & "20260101" & "20260101" & "1200" & "IG" & "CL000001",
             "20" & "01" & "123456780" & "987654321" & "20260101" & "20260101" & "BUNDLE0001" & "0001" & "01" & "123456780",
             "25" & Space(15) & " " & "123456780" & "12345".PadRight(20) & "0000001000" & "000000000000001" & "G 1Y000",
-            "70" & "0001" & "000000001000" & "000000000000" & "00000",
+            "70" & "0001" & "000000009999" & "000000001000" & "00000",
             "90" & "000001" & "00000001" & "00000000001000" & "000000000",
             "99" & "000001" & "00000007" & "00000001" & "0000000000001000"}
         Using oFile As FileStream = File.Create(strPath)

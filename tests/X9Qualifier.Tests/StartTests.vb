@@ -6,18 +6,24 @@ Imports Xunit
 ''' the settings written when the window is closed.
 ''' </summary>
 Public Class StartTests
+    Implements IDisposable
+
+    Private ReadOnly m_strHome As String = NewHome()
+
     Private Shared ReadOnly FreeVersionTitle As String = "X9 Qualifier - Free Version"
     Private Shared ReadOnly MainTitle As String = "X9 Qualifier" & If(IntPtr.Size = 8, " x64", "") & " V3.27 Basic Edition"
 
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(m_strHome, True)
+    End Sub
+
     <Fact>
     Public Sub NewUserSeesFreeVersionDialogAndClosingSavesTheSettings()
-        Dim strHome As String = NewHome()
+        Assert.Equal(0, RunProgram(m_strHome, {FreeVersionTitle, MainTitle}))
 
-        Assert.Equal(0, RunProgram(strHome, {FreeVersionTitle, MainTitle}))
-
-        Dim strINI As String = File.ReadAllText(Path.Combine(SettingsFolder(strHome), "X9Qualifier.ini"))
+        Dim strINI As String = File.ReadAllText(Path.Combine(SettingsFolder(m_strHome), "X9Qualifier.ini"))
         Assert.Contains("DimMinWidth=4.2" & vbLf, strINI)
-        Assert.Contains("entering GUI operation of free version", ReadLog(strHome))
+        Assert.Contains("entering GUI operation of free version", ReadLog(m_strHome))
     End Sub
 
     ''' <summary>
@@ -26,13 +32,12 @@ Public Class StartTests
     ''' </summary>
     <Fact>
     Public Sub NextStartReadsTheSavedSettingsBack()
-        Dim strHome As String = NewHome()
-        Dim strINI As String = Path.Combine(SettingsFolder(strHome), "X9Qualifier.ini")
-        Directory.CreateDirectory(SettingsFolder(strHome))
+        Dim strINI As String = Path.Combine(SettingsFolder(m_strHome), "X9Qualifier.ini")
+        Directory.CreateDirectory(SettingsFolder(m_strHome))
         File.WriteAllLines(strINI, {"[X9Qualifier]", "DimMinWidth=5.25", "CompMaxBackSize=90000", "TestAllItems=Yes",
                                     "FileName=/data/day1.x937", "InputFilename1=/data/day1.x937", "DestinationFile=/data/out.x937"})
 
-        Assert.Equal(0, RunProgram(strHome, {FreeVersionTitle, MainTitle}))
+        Assert.Equal(0, RunProgram(m_strHome, {FreeVersionTitle, MainTitle}))
 
         Dim aLines() As String = File.ReadAllLines(strINI)
         For Each strSetting As String In {"DimMinWidth=5.25", "CompMaxBackSize=90000", "TestAllItems=Yes",
