@@ -81,8 +81,8 @@ Friend Module ProgramRunner
     Private Declare Function XFlush Lib "libX11" (ByVal hDisplay As IntPtr) As Integer
 
     ''' <summary>
-    ''' Waits up to 30 seconds for a top-level window whose title begins with strTitle, then asks it
-    ''' to close.
+    ''' Waits up to 30 seconds for a top-level window whose title begins with strTitle, asks it to
+    ''' close, and waits until it is gone.
     ''' </summary>
     Private Sub CloseWindow(ByVal strTitle As String, ByVal oProcess As Process)
         Dim hDisplay As IntPtr = XOpenDisplay(IntPtr.Zero)
@@ -100,6 +100,10 @@ Friend Module ProgramRunner
                     oEvent.nData0 = XInternAtom(hDisplay, "WM_DELETE_WINDOW", 0)
                     XSendEvent(hDisplay, hWindow, 0, IntPtr.Zero, oEvent)
                     XFlush(hDisplay)
+                    While FindWindow(hDisplay, strTitle) = hWindow And Not oProcess.HasExited
+                        Assert.True(DateTime.Now < dtEnd, "the window """ & strTitle & """ did not close")
+                        Threading.Thread.Sleep(200)
+                    End While
                     Exit Sub
                 End If
                 Assert.False(oProcess.HasExited, "the program ended before showing """ & strTitle & """")
