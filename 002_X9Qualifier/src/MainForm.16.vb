@@ -125,7 +125,7 @@ Partial Public Class MainForm
         ' single-file branch falls back to the source file name. CorrectTIFFViewDestination
         ' repeats this rule and must stay in step with it.
         If strCorrectorDestExtension.Length = 0 AndAlso strCorrectorDestBase.Length > 0 Then
-            strCorrectorDestPath = strCorrectorDestPath + strCorrectorDestBase + "\"
+            strCorrectorDestPath = System.IO.Path.Combine(strCorrectorDestPath, strCorrectorDestBase) + "\"
             strCorrectorDestBase = ""
         End If
         nDestLength = strCorrectorDestPath.Length
@@ -356,8 +356,8 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Single-file mode picks a file. Folder mode stores the chosen folder path itself, with no
-    ''' file name or wildcard added.
+    ''' Single-file mode picks a file. Folder mode stores the chosen folder with the wildcard *.*,
+    ''' which the correction takes for every file of the folder.
     ''' </summary>
     Private Sub SourceTIFFCorrectPath_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SourceTIFFCorrectPath.Click
 
@@ -409,7 +409,7 @@ Partial Public Class MainForm
                 If g_fbdTIFFCorrectSelectSourceDir.ShowDialog() = Windows.Forms.DialogResult.OK Then
 
                     ' Store the file location:
-                    Me.T_TIFFCorrectorSource.Text = g_fbdTIFFCorrectSelectSourceDir.SelectedPath
+                    Me.T_TIFFCorrectorSource.Text = g_fbdTIFFCorrectSelectSourceDir.SelectedPath & "\*.*"
 
                 End If
             Catch
@@ -591,7 +591,7 @@ Partial Public Class MainForm
             strCorrectorDestBase = System.IO.Path.GetFileNameWithoutExtension(T_TIFFCorrectorDest.Text)
             strCorrectorDestExtension = System.IO.Path.GetExtension(T_TIFFCorrectorDest.Text)
             If strCorrectorDestExtension.Length = 0 AndAlso strCorrectorDestBase.Length > 0 Then
-                strCorrectorDestPath = strCorrectorDestPath + strCorrectorDestBase + "\"
+                strCorrectorDestPath = System.IO.Path.Combine(strCorrectorDestPath, strCorrectorDestBase) + "\"
                 strCorrectorDestBase = ""
             End If
             nDestLength = strCorrectorDestPath.Length

@@ -184,10 +184,10 @@ Public Class x9cmd
                         If arg.Length = 0 Then
                             Continue For
                         End If
-                        ' An unknown option starting with - or / is invalid. Any other token must
-                        ' name an existing file and becomes the source.
+                        ' An unknown option starting with - is invalid. Any other token, a path
+                        ' starting with / included, must name an existing file and becomes the source.
                         Select Case arg(0)
-                            Case "-", "/"
+                            Case "-"
                                 bValid = False
                             Case Else
                                 If IO.File.Exists(arg) Then

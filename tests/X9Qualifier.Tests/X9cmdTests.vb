@@ -29,7 +29,6 @@ Public Class X9cmdTests
     ''' lengths, runs the analysis and returns the CSV's lines.
     ''' </summary>
     Private Shared Function Analyze(ByVal strRecords() As String, ByVal bEbcdic As Boolean, ByVal bIntel As Boolean) As String()
-        ' A relative name: x9cmd takes a token that starts with "/" for an option.
         Dim strSource As String = "x9cmd" & Guid.NewGuid().ToString("N") & ".x9"
         Dim strLog As String = strSource & ".csv"
         Using fs As FileStream = File.Create(strSource)
