@@ -4,7 +4,7 @@ Option Explicit On
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
-    Private Sub MenuViewDest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewDest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewDest.Click
         Dim strFile As String
         Dim jCount As Integer
         Dim strExt As String
@@ -144,7 +144,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub MenuViewSuspects_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewSuspects_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewSuspects.Click
         Dim jCount As Integer
         Dim strExt As String
         Dim shellViewsuspect As String
@@ -299,7 +299,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub MenuViewReportXML_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewReportXML_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewReportXML.Click
         Dim jCount As Integer
         Dim shellViewxml As String
         Dim lx9regconst As Integer
@@ -357,7 +357,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub MenuViewReportPDF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewReportPDF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewReportPDF.Click
         Dim jCount As Integer
         Dim shellViewpdf As String
         Dim lx9regconst As Integer
@@ -433,7 +433,7 @@ Partial Public Class MainForm
         System.IO.File.Delete(strXSLfile)
     End Sub
 
-    Private Sub MenuViewPickList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewPickList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewPickList.Click
         Dim jCount As Integer
         Dim shellViewlist As String
         Dim lx9regconst As Integer
@@ -482,7 +482,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub MenuViewLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewLog.Click
         Dim jCount As Integer
         Dim shellViewlog As String
         Dim lx9regconst As Integer
@@ -542,7 +542,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub MenuViewSummary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewSummary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewSummary.Click
         Dim jCount As Integer
         Dim shellViewsum As String
         Dim lx9regconst As Integer
@@ -598,7 +598,7 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub MenuViewAnalysis_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuViewAnalysis_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewAnalysis.Click
         ' The source path is passed in so that the analysis can also be shown for a file other
         ' than the current selection.
         ViewAnalysis(T_Filename.Text)

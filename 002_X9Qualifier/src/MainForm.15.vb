@@ -55,11 +55,11 @@ Partial Public Class MainForm
 
     End Sub
 
-    Private Sub SourceFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SourceFile.Click
+    Private Sub SourceFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SourceFile.Click, MenuSourceFile.Click
         '30 May 2006 code to allow for the selection of a source input file
         SelectSourceFile()
     End Sub
-    Private Sub DestinationFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DestinationFile_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuDestFile.Click
         '30 May 2006 code to allow for the selection of a destinnation output file
         SelectDestinationFile()
     End Sub
