@@ -132,7 +132,7 @@ Partial Public Class MainForm
     ''' boxes stay as the user set them. The preset's menu item is checked, the other presets are
     ''' cleared, and the title shows the preset's name.
     ''' </summary>
-    Private Sub SetQualifierPreset(ByVal mnuPreset As MenuItem, ByVal ParamArray chkGroups() As CheckBox())
+    Private Sub SetQualifierPreset(ByVal mnuPreset As MenuItem, ByVal ParamArray chkGroups As CheckBox()())
         Dim chkTest As CheckBox
         Dim mnuItem As MenuItem
 
