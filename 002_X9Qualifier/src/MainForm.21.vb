@@ -68,14 +68,16 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Sets the Test Selection boxes to one preset: the boxes given are checked and every other
-    ''' test box is cleared. The preset's menu item is checked and the other presets cleared, and
-    ''' the title names the preset.
+    ''' Sets the Test Selection boxes to one preset: the boxes of the groups given are checked and
+    ''' every other test box is cleared; Custom leaves the boxes as the user set them. The preset's
+    ''' menu item is checked and the other presets cleared, and the title names the preset.
     ''' </summary>
-    Private Sub SetQualifierPreset(ByVal oMenuItem As MenuItem, ByVal strPresetName As String, ByVal ParamArray aChecked() As CheckBox)
-        For Each oBox As CheckBox In TestSelectionBoxes()
-            oBox.Checked = Array.IndexOf(aChecked, oBox) >= 0
-        Next
+    Private Sub SetQualifierPreset(ByVal oMenuItem As MenuItem, ByVal strPresetName As String, ByVal ParamArray aGroups As CheckBox()())
+        If oMenuItem IsNot MenuPresetCustom Then
+            For Each oBox As CheckBox In TestSelectionBoxes()
+                oBox.Checked = aGroups.Any(Function(aChecked) Array.IndexOf(aChecked, oBox) >= 0)
+            Next
+        End If
         For Each oItem As MenuItem In MenuQPresets.MenuItems
             oItem.Checked = oItem Is oMenuItem
         Next
@@ -87,12 +89,7 @@ Partial Public Class MainForm
     ''' the print test, and the image quality tests.
     ''' </summary>
     Private Sub PresetX9_181_IQA()
-        SetQualifierPreset(MenuPresetIQA, "Image Quality Assurance", _
-                           B_OpPrivateTags, B_OpSubFile, B_OPTIFFOptions, B_OpMissingTags, B_OpEndianDir, _
-                           B_OpRes200dpi, B_OpBW, B_OpDataMismatch, B_OpWrongDataType, B_OpNotTIFF, _
-                           B_OpMissingImage, B_OpValidEOFB, B_OpX937Format, B_OpResolution, B_OpCompG4, _
-                           B_OpCompSize, B_OpDimensions, B_OpDecompression, B_OpImageDarkness, _
-                           B_OpSpotNoise, B_OpImageSkew, B_OpCorners)
+        SetQualifierPreset(MenuPresetIQA, "Image Quality Assurance", X9_181Tests(), ImageQualityTests())
     End Sub
 
     ''' <summary>

@@ -127,68 +127,32 @@ Partial Public Class MainForm
     End Function
 
     ''' <summary>
-    ''' Every Qualifier Presets entry comes here. Given check box groups, every box of the Test
-    ''' Selection tab is cleared and the boxes of the groups are checked; given none (Custom), the
-    ''' boxes stay as the user set them. The preset's menu item is checked, the other presets are
-    ''' cleared, and the title shows the preset's name.
-    ''' </summary>
-    Private Sub SetQualifierPreset(ByVal mnuPreset As MenuItem, ByVal ParamArray chkGroups As CheckBox()())
-        Dim chkTest As CheckBox
-        Dim mnuItem As MenuItem
-
-        If chkGroups.Length > 0 Then
-            ClearCheckBoxes(TabTIFF)
-            For Each chkGroup As CheckBox() In chkGroups
-                For Each chkTest In chkGroup
-                    chkTest.Checked = True
-                Next
-            Next
-        End If
-
-        For Each mnuItem In New MenuItem() {MenuPresetFRB, MenuPresetOldFRB, MenuPresetMajorBank, MenuPresetX9, _
-                                            MenuPresetPrintCompatible, MenuPresetIQA, MenuPresetIQAECCHO, _
-                                            MenuPresetPersonalCheck, MenuPresetMICRMatch, MenuMMArchive, _
-                                            MenuPresetBalance, MenuPresetBadCharacters, MenuPresetOriginallyPaper, _
-                                            MenuPresetCustom}
-            mnuItem.Checked = (mnuItem Is mnuPreset)
-        Next
-        Enable_UserInterfaceOptions()
-        Call CreateAppTitleBar(mnuPreset.Text.Trim() & " ")
-    End Sub
-
-    Private Sub ClearCheckBoxes(ByVal ctlParent As Control)
-        If TypeOf ctlParent Is CheckBox Then
-            CType(ctlParent, CheckBox).Checked = False
-        End If
-        For Each ctlChild As Control In ctlParent.Controls
-            ClearCheckBoxes(ctlChild)
-        Next
-    End Sub
-
-    ''' <summary>
     ''' Federal Reserve Bank: all of X9.100-181 with none of its variations, the image sizes, and
     ''' the file's balance and type.
     ''' </summary>
     Private Sub MenuPresetFRB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetFRB.Click
-        SetQualifierPreset(MenuPresetFRB, X9_181Tests(), X9_181Variations(), {B_OpCompSize, B_OpDimensions, B_OpBalance, B_OpType})
+        SetQualifierPreset(MenuPresetFRB, "Federal Reserve Bank", X9_181Tests(), X9_181Variations(), {B_OpCompSize, B_OpDimensions, B_OpBalance, B_OpType})
     End Sub
 
     ''' <summary>
     ''' The Federal Reserve profile from before 11/17/2008, which had no image size tests.
     ''' </summary>
     Private Sub MenuPresetOldFRB_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetOldFRB.Click
-        SetQualifierPreset(MenuPresetOldFRB, X9_181Tests(), X9_181Variations(), {B_OpBalance, B_OpType})
+        SetQualifierPreset(MenuPresetOldFRB, "FRB Pre-11/17/2008", X9_181Tests(), X9_181Variations(), {B_OpBalance, B_OpType})
     End Sub
 
     ''' <summary>
     ''' A major bank takes the variations X9.100-181 allows, and tests sizes, balance and type.
     ''' </summary>
     Private Sub MenuPresetMajorBank_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetMajorBank.Click
-        SetQualifierPreset(MenuPresetMajorBank, X9_181Tests(), {B_OpCompSize, B_OpDimensions, B_OpBalance, B_OpType})
+        SetQualifierPreset(MenuPresetMajorBank, "Major Bank Format", X9_181Tests(), {B_OpCompSize, B_OpDimensions, B_OpBalance, B_OpType})
     End Sub
 
+    ''' <summary>
+    ''' X9.100-181 alone: the TIFF tests of the standard, none of the variations it allows.
+    ''' </summary>
     Private Sub MenuPresetX9_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetX9.Click
-        PresetX9_181_IQA()
+        SetQualifierPreset(MenuPresetX9, "X9.100-181", X9_181Tests())
     End Sub
 
     ''' <summary>
@@ -196,22 +160,19 @@ Partial Public Class MainForm
     ''' printable size.
     ''' </summary>
     Private Sub MenuPresetPrintCompatible_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetPrintCompatible.Click
-        SetQualifierPreset(MenuPresetPrintCompatible, X9_181Tests(), {B_OpPrintReady, B_OpDimensions})
+        SetQualifierPreset(MenuPresetPrintCompatible, "IRD Print", X9_181Tests(), {B_OpPrintReady, B_OpDimensions})
     End Sub
 
-    ''' <summary>
-    ''' Image quality alone: every Image Quality test, and an image that is there and is a TIFF.
-    ''' </summary>
     Private Sub MenuPresetIQA_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetIQA.Click
-        SetQualifierPreset(MenuPresetIQA, ImageQualityTests(), {B_OpMissingImage, B_OpNotTIFF})
+        PresetX9_181_IQA()
     End Sub
 
     ''' <summary>
-    ''' Image quality for an ECCHO exchange: the IQA tests and the exchange file's own format,
-    ''' balance and type.
+    ''' Image Quality Assurance for an ECCHO exchange, where the file must also balance and be of
+    ''' the right type.
     ''' </summary>
     Private Sub MenuPresetIQAECCHO_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetIQAECCHO.Click
-        SetQualifierPreset(MenuPresetIQAECCHO, ImageQualityTests(), {B_OpMissingImage, B_OpNotTIFF, B_OpX937Format, B_OpBalance, B_OpType})
+        SetQualifierPreset(MenuPresetIQAECCHO, "IQA ECCHO", X9_181Tests(), ImageQualityTests(), {B_OpBalance, B_OpType})
     End Sub
 
     ''' <summary>
@@ -222,25 +183,25 @@ Partial Public Class MainForm
         T_PCDimMaxWidth.Text = "6.25"
         T_PCDimMinHeight.Text = "2.28"
         T_PCDimMaxHeight.Text = "4.52"
-        SetQualifierPreset(MenuPresetPersonalCheck, {B_OpDimensions})
+        SetQualifierPreset(MenuPresetPersonalCheck, "Personal Check", {B_OpDimensions})
     End Sub
 
     ''' <summary>
     ''' MICR Match reads the MICR line from the image, so it needs Decompression.
     ''' </summary>
     Private Sub MenuPresetMICRMatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetMICRMatch.Click
-        SetQualifierPreset(MenuPresetMICRMatch, {B_OpDecompression, B_OpMICRMismatch})
+        SetQualifierPreset(MenuPresetMICRMatch, "MICR Match", {B_OpDecompression, B_OpMICRMismatch})
     End Sub
 
     ''' <summary>
     ''' MICR Match on an archive file, whose images must all be there in a well-formed X9.37 file.
     ''' </summary>
     Private Sub MenuMMArchive_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuMMArchive.Click
-        SetQualifierPreset(MenuMMArchive, {B_OpDecompression, B_OpMICRMismatch, B_OpX937Format, B_OpMissingImage})
+        SetQualifierPreset(MenuMMArchive, "MICR Match Archive", {B_OpDecompression, B_OpMICRMismatch, B_OpX937Format, B_OpMissingImage})
     End Sub
 
     Private Sub MenuPresetBalance_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetBalance.Click
-        SetQualifierPreset(MenuPresetBalance, {B_OpBalance})
+        SetQualifierPreset(MenuPresetBalance, "Balance", {B_OpBalance})
     End Sub
 
     ''' <summary>
@@ -248,7 +209,7 @@ Partial Public Class MainForm
     ''' of the other tests.
     ''' </summary>
     Private Sub MenuPresetBadCharacters_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetBadCharacters.Click
-        SetQualifierPreset(MenuPresetBadCharacters, {B_OpBadChars})
+        SetQualifierPreset(MenuPresetBadCharacters, "Bad Characters", {B_OpBadChars})
     End Sub
 
     ''' <summary>
@@ -258,11 +219,11 @@ Partial Public Class MainForm
     Private Sub MenuPresetOriginallyPaper_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetOriginallyPaper.Click
         T_MinMicrConfidence.Text = "0"
         T_MinRCCThreshold.Text = "100"
-        SetQualifierPreset(MenuPresetOriginallyPaper, {B_OpDecompression, B_OpMICRMismatch})
+        SetQualifierPreset(MenuPresetOriginallyPaper, "Not Originally Paper", {B_OpDecompression, B_OpMICRMismatch})
     End Sub
 
     Private Sub MenuPresetCustom_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetCustom.Click
-        SetQualifierPreset(MenuPresetCustom)
+        SetQualifierPreset(MenuPresetCustom, "Custom Format")
     End Sub
 
 #End Region

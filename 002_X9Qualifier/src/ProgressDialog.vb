@@ -27,10 +27,11 @@ Public Class ProgressDialog
         Application.DoEvents()
         ProgressBar1.Refresh()
         Me.Refresh()
-        ' The Cancel click is handled during DoEvents, before bCancel is tested.
+        ' The Cancel click is handled during DoEvents, before bCancel is tested. So is the main
+        ' form's Cancel Current Operation, which sets Stop.
         Application.DoEvents()
         ' bCancel is never reset, so every later call reports cancel.
-        If bCancel Then
+        If bCancel Or x9qobj.ProgressStatus = X9ProgressStatus.Stop Then
             x9qobj.ProgressStatus = X9ProgressStatus.Stop
             Return X9ProgressStatus.Stop
         End If
