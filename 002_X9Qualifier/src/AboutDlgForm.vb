@@ -8,7 +8,7 @@ Public Class AboutDlgForm
     End Sub
 
     Private Sub AboutOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles AboutOK.Click
-        ActiveForm.Close()
+        Me.Close()
     End Sub
 
     Private Sub AboutDlgForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -90,8 +90,8 @@ Partial Public Class MainForm
         If g_nAMPLibLicenseFlag > 0 Then
             x9qobj.GetAmpLibVersion(strVersion, nMajor1, nMajor2, nMinor1, nMinor2)
             dlgAbout.AboutAMPLibLicense.Text = "AMPLib Version " & strVersion
-            dlgAbout.AboutAMPLibLicenseDetails.Text = g_strAMPLibLicenseAvailability
         End If
+        dlgAbout.AboutAMPLibLicenseDetails.Text = g_strAMPLibLicenseAvailability
         dlgAbout.ShowDialog(Me)
         dlgAbout.Dispose()
     End Sub
