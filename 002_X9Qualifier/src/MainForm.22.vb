@@ -176,13 +176,15 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Image dimensions against the personal check sizes, which are set to the program's defaults.
+    ''' Image dimensions against the personal check sizes, which are set to the settings' defaults.
     ''' </summary>
     Private Sub MenuPresetPersonalCheck_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetPersonalCheck.Click
-        T_PCDimMinWidth.Text = "4.2"
-        T_PCDimMaxWidth.Text = "6.25"
-        T_PCDimMinHeight.Text = "2.28"
-        T_PCDimMaxHeight.Text = "4.52"
+        Dim oDefaults As New VBAX9FileIO(VBG)
+
+        T_PCDimMinWidth.Text = oDefaults.s_PCDimMinWidth
+        T_PCDimMaxWidth.Text = oDefaults.s_PCDimMaxWidth
+        T_PCDimMinHeight.Text = oDefaults.s_PCDimMinHeight
+        T_PCDimMaxHeight.Text = oDefaults.s_PCDimMaxHeight
         SetQualifierPreset(MenuPresetPersonalCheck, "Personal Check", {B_OpDimensions})
     End Sub
 
@@ -214,11 +216,12 @@ Partial Public Class MainForm
 
     ''' <summary>
     ''' Not Originally Paper reads the MICR line like MICR Match. A minimum read confidence of 0
-    ''' and a threshold above 50 make Test File pass the threshold to the engine.
+    ''' and a threshold above 50 (the default is 100) make Test File pass the threshold to the
+    ''' engine.
     ''' </summary>
     Private Sub MenuPresetOriginallyPaper_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuPresetOriginallyPaper.Click
         T_MinMicrConfidence.Text = "0"
-        T_MinRCCThreshold.Text = "100"
+        T_MinRCCThreshold.Text = New VBAX9FileIO(VBG).s_MinRCCThreshold
         SetQualifierPreset(MenuPresetOriginallyPaper, "Not Originally Paper", {B_OpDecompression, B_OpMICRMismatch})
     End Sub
 

@@ -9,8 +9,9 @@ Imports Xunit
 ''' Runs a test inside the program's own main window. MainForm's start reads the command line, and
 ''' a test runner's arguments would send it to command-line mode, so the test is run again in a
 ''' process of its own with no arguments: MenuHost.exe, made here with Reflection.Emit, whose Main
-''' is FormHost.RunTest. There the form is built by its own constructor (splash, free-version
-''' dialog, settings from a fresh home folder), and the test method runs on the form's thread.
+''' is FormHost.RunTest, on a display of its own. There the form is built by its own constructor
+''' (splash, free-version dialog, settings from a fresh home folder), and the test method runs on
+''' the form's thread.
 ''' Dialogs the program opens are closed by a timer, which keeps what each one said.
 ''' </summary>
 Public Module FormHost
@@ -41,7 +42,8 @@ Public Module FormHost
         If Form IsNot Nothing Then
             Return True
         End If
-        Dim oInfo As New ProcessStartInfo("mono", """" & HostExe() & """")
+        ' A display of its own, so that no other test's windows are taken for the program's.
+        Dim oInfo As New ProcessStartInfo("xvfb-run", "-a mono """ & HostExe() & """")
         oInfo.UseShellExecute = False
         oInfo.RedirectStandardOutput = True
         oInfo.RedirectStandardError = True

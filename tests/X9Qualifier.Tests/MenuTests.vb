@@ -5,7 +5,8 @@ Imports Xunit
 
 ''' <summary>
 ''' What the menus ask of the running program: each test runs in the program's own main window
-''' (FormHost), as a new user of the free version starts it.
+''' (FormHost), as a new user of the free version starts it. The tests take turns (one collection),
+''' each with a display of its own.
 ''' </summary>
 Friend Module MenuTestFiles
 
@@ -140,6 +141,7 @@ End Module
 ''' The Qualifier Presets menu: each entry sets the Test Selection boxes to its profile, checks its
 ''' own entry and names itself in the title.
 ''' </summary>
+<Collection("Program window")>
 Public Class PresetMenuTests
 
     Private Shared Function CheckedBoxes() As String
@@ -213,6 +215,7 @@ End Class
 ''' Custom presets files (File menu): save, load, the recent list on the Qualifier Presets menu,
 ''' and clearing that list. They are for licensed users; the test sets the licence flag.
 ''' </summary>
+<Collection("Program window")>
 Public Class CustomPresetsTests
 
     Private Shared Function RecentEntries() As String()
@@ -270,6 +273,7 @@ End Class
 ''' The View Details and View Analysis menus: in the free version each answers with the demo
 ''' message; behind the licence check each opens the configured viewer on its file.
 ''' </summary>
+<Collection("Program window")>
 Public Class ViewMenuTests
 
     <Fact>
@@ -345,6 +349,7 @@ End Class
 ''' <summary>
 ''' The File menu's own entries and the Help menu's About box.
 ''' </summary>
+<Collection("Program window")>
 Public Class FileAndHelpMenuTests
 
     <Fact>
@@ -442,6 +447,7 @@ End Class
 ''' The Setup menu: folder and file defaults, viewer applications, cleaning the working folder,
 ''' and the debug trace log.
 ''' </summary>
+<Collection("Program window")>
 Public Class SetupMenuTests
 
     <Fact>
