@@ -27,6 +27,7 @@ static const struct { int code; const char *text; } messages[] = {
     { X9_NOTBALANCED, "The file does not balance: control records differ from the items" },
     { X9_BADCHARS, "Bad characters were found (replaced by * when a destination is written)" },
     { X9_FILETYPE, "The file's code page or byte order is not the one asked for" },
+    { X9_DUPLICATES, "Duplicate items were found" },
 };
 
 const char *x9_message(int code)

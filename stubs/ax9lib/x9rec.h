@@ -26,7 +26,8 @@ enum {
     X9_IMAGEPROFILE = 151,  /* images don't conform to the X9.100-181 TIFF profile */
     X9_NOTBALANCED = 152,   /* control records don't match the items */
     X9_BADCHARS = 156,      /* characters outside the allowed set */
-    X9_FILETYPE = 161       /* code page or byte order other than asked */
+    X9_FILETYPE = 161,      /* code page or byte order other than asked */
+    X9_DUPLICATES = 170     /* items already seen (duplicate test) */
 };
 const char *x9_message(int code); /* NULL for a code the stand-in never returns */
 
