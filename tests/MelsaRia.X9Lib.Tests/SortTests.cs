@@ -67,33 +67,36 @@ namespace MelsaRia.X9Lib.Tests
             Assert.Equal("300 200 100", Sorted(lib.CutterSort(file, 2)));
             Assert.Equal("200 300 100", Sorted(lib.GroupAccount(file, 0, "")));
             Assert.Equal(2, Count(Types(P("s.x9")), "20"));
-        }
 
-        [Fact]
-        public void SortDetectDups_TestDup_TestAddDup_FindRepeatedItems()
-        {
-            string file = Items(("33333333", 300), ("11111111", 100), ("22222222", 200), ("33333333", 300), ("11111111", 500)).Write(P("a.x9"));
-            var lib = new X9Lib { WorkingDirectory = dir, DestinationFile = P("s.x9"), PickFile = P("dups.txt"), SourcePickFile = P("orig.txt") };
-            Assert.Equal(Ok, lib.SortDetectDups(file, false, 1, out int count));
+            file = Items(("33333333", 300), ("11111111", 100), ("22222222", 200), ("33333333", 300), ("11111111", 500)).Write(P("d.x9"));
+            var dl = new X9Lib { WorkingDirectory = dir, DestinationFile = P("s.x9"), PickFile = P("dups.txt"), SourcePickFile = P("orig.txt") };
+            Assert.Equal(Ok, dl.SortDetectDups(file, false, 1, out int count));
             Assert.Equal(1, count);
             Assert.Equal(new[] { "1,1,4,DUPLICATE of 1,1,1" }, File.ReadAllLines(P("dups.txt")));
             Assert.Equal(new[] { "1,1,1,DUPLICATED" }, File.ReadAllLines(P("orig.txt")));
             Assert.Equal("100 500 200 300 300", Amounts(P("s.x9")));
-            Assert.Equal(Ok, lib.SortDetectDups(file, true, 1, out count));
+            Assert.Equal(Ok, dl.SortDetectDups(file, true, 1, out count));
             Assert.Equal(2, count);
-            Assert.Equal(Ok, lib.SortDetectDups(file, true, 5, out count));
+            Assert.Equal(Ok, dl.SortDetectDups(file, true, 5, out count));
             Assert.Equal(1, count);
+        }
 
+        [Fact]
+        public void TestDup_TestAddDup_FindItemsOfTheHistory()
+        {
+            string file = Items(("33333333", 300), ("11111111", 100), ("33333333", 300)).Write(P("a.x9"));
             string other = Items(("44444444", 400)).Write(P("b.x9")), hist = P("history.txt");
+            var lib = Lib();
             Assert.Equal(Ok, lib.TestDup(file, hist, out string data));
             Assert.Equal((X9Result)170, lib.TestAddDup(file, hist, out data));
-            Assert.Contains("Item 1,1,4 is a duplicate", data);
-            Assert.Equal(4, File.ReadAllLines(hist).Length);
+            Assert.Contains("Item 1,1,3 is a duplicate", data);
+            Assert.Equal(2, File.ReadAllLines(hist).Length);
             Assert.Equal((X9Result)170, lib.TestDup(file, hist, out data));
-            Assert.Contains("5 of 5 items already in the history", data);
+            Assert.Contains("3 of 3 items already in the history", data);
             Assert.Equal("Duplicate items were found", lib.LastMessage);
             Assert.Equal(Ok, lib.TestAddDup(other, hist, out data));
             Assert.Equal((X9Result)170, lib.TestDup(other, hist, out _));
         }
     }
 }
+
