@@ -990,10 +990,9 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = IO.Path.GetFileName(InputFilePath)
-                    ' This case looks for the working log under the full file name plus ".log"
-                    ' (a.x937.log). The Test and CorrectMICR cases drop the extension (a.log). The
-                    ' copy in the results directory always keeps it.
-                    dcscdataXtractr = actionsourcepath & "\" & arg & ".log"
+                    ' The library's working log drops the extension (a.log); the copy in the
+                    ' results directory keeps it (a.x937.log).
+                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     ' Copy overwrites an existing results log. A failed copy is only logged and
                     ' does not change the exit code.
@@ -1072,7 +1071,7 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & arg & ".log"
+                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
                         System.IO.File.Copy(dcscdataXtractr, logfilepath, True)

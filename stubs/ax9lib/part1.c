@@ -298,6 +298,8 @@ static void check_item(QualCtx *q, const X9File *f, int ix, Problems *pr)
     char route[10], aux[16];
     x9_get(d, d->type == 25 ? 19 : 3, 9, route);
     x9_get(d, 3, 15, aux);
+    if ((m & TTP_MICRMISMATCH) && !aba_ok(route)) /* from record data: the routing number against its check digit */
+        problem(pr, K_FORMAT, "MICRMISMATCH", "routing number %s fails its check digit", route);
     q->personal = (x->dblMaxWidthPersonal > 0 || x->dblMaxHeightPersonal > 0) &&
                   (d->type == 25 && (strspn(aux, " ") == 15 || (x->nTreatNonABAasPersonal && !aba_ok(route))));
     for (int k = 0; k < it->nrec; k++) {

@@ -73,7 +73,7 @@ Public Class CommandLineTests
     ''' A small X9.37 file (ASCII, lengths big-endian): one cash letter, one bundle, one $10.00 item;
     ''' the bundle control says $99.99.
     ''' </summary>
-    Private Shared Sub WriteX9File(ByVal strPath As String)
+    Friend Shared Sub WriteX9File(ByVal strPath As String)
         Dim aRecords() As String = {
             "01" & "03" & "T" & "123456780" & "987654321" & "20260101" & "1200" & "N" & "DEST BANK".PadRight(18) & "ORIGIN BANK".PadRight(18) & " US",
             "10" & "01" & "123456780" & "987654321" & "20260101" & "20260101" & "1200" & "IG" & "CL000001",

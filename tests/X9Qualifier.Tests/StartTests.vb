@@ -10,8 +10,8 @@ Public Class StartTests
 
     Private ReadOnly m_strHome As String = NewHome()
 
-    Private Shared ReadOnly FreeVersionTitle As String = "X9 Qualifier - Free Version"
-    Private Shared ReadOnly MainTitle As String = "X9 Qualifier" & If(IntPtr.Size = 8, " x64", "") & " V3.27 Basic Edition"
+    Friend Shared ReadOnly FreeVersionTitle As String = "X9 Qualifier - Free Version"
+    Friend Shared ReadOnly MainTitle As String = "X9 Qualifier" & If(IntPtr.Size = 8, " x64", "") & " V3.27 Basic Edition"
 
     Public Sub Dispose() Implements IDisposable.Dispose
         Directory.Delete(m_strHome, True)
