@@ -47,17 +47,20 @@ Public Module FormHost
         oInfo.UseShellExecute = False
         oInfo.RedirectStandardOutput = True
         oInfo.RedirectStandardError = True
-        oInfo.EnvironmentVariables("HOME") = ProgramRunner.NewHome()
+        Dim strHome As String = ProgramRunner.NewHome()
+        oInfo.EnvironmentVariables("HOME") = strHome
         oInfo.EnvironmentVariables.Remove("XDG_CONFIG_HOME")
         oInfo.EnvironmentVariables("MONO_IOMAP") = "all"
         oInfo.EnvironmentVariables("X9Q_TEST") = oTest.GetType().FullName & "|" & strMethod
         Using oProcess As Process = Process.Start(oInfo)
             Dim oOut = oProcess.StandardOutput.ReadToEndAsync()
             Dim oError = oProcess.StandardError.ReadToEndAsync()
-            If Not oProcess.WaitForExit(120000) Then
+            Dim bEnded As Boolean = oProcess.WaitForExit(120000)
+            If Not bEnded Then
                 oProcess.Kill()
-                oProcess.WaitForExit()
             End If
+            Directory.Delete(strHome, True)
+            Assert.True(bEnded, "the test did not end in the program's window")
             Assert.True(oProcess.ExitCode = 0, oOut.Result & oError.Result)
         End Using
         Return False
