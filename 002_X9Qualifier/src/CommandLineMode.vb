@@ -674,9 +674,9 @@ Class CommandLineMode
         Me.x9qobj.SetQASpotParams(intFrontSpotWidth, intFrontSpotHeight, intFrontSpotDensity, intBackSpotWidth, intBackSpotHeight, intBackSpotDensity)
 
         ' Defaults apply only when no results directory came from either the command line or the
-        ' INI. For input C:\in\a.x937 with no working directory either, the working directory
-        ' becomes C:\in\Images and results go to C:\in.
-        If resultscd.Length() = 0 Then
+        ' INI and a source file is given. For input C:\in\a.x937 with no working directory either,
+        ' the working directory becomes C:\in\Images and results go to C:\in.
+        If resultscd.Length() = 0 AndAlso InputFilePath.Length() > 0 Then
             If InputWorkingDirectory.Length() = 0 Then
                 InputWorkingDirectory = IO.Path.GetDirectoryName(InputFilePath) & "\Images"
             End If

@@ -183,13 +183,15 @@ Public Class CommandLineJobTests
     End Sub
 
     ''' <summary>
-    ''' The logged text is the engine's version as the library reports it.
+    ''' The logged text is the engine's version as the library reports it. The settings are those
+    ''' the GUI writes by default, with no results folder.
     ''' </summary>
     <Fact>
     Public Sub GetVersionLogsTheEngineVersion()
         Dim strVersion As String = ""
         Dim nMajor1, nMajor2, nMinor1, nMinor2 As Integer
         Assert.Equal(MelsaRia.X9Lib.X9Result.Success, New MelsaRia.X9Lib.X9qLib().GetVersion(strVersion, nMajor1, nMajor2, nMinor1, nMinor2))
+        Assert.True(New X9Qualifier.VBAX9FileIO(New X9Qualifier.vbax9globals()).F_SaveSettingsFile(m_strINI))
 
         Assert.Equal(0, RunProgram(m_strHome, {}, "GetVersion", "-i", m_strINI))
         Assert.Contains("GetVersion -i " & m_strINI & vbLf & "     " & strVersion & vbLf, ReadLog(m_strHome))
