@@ -168,7 +168,6 @@ int x9TraceError(const char *traceMessage);
 int x9BaseFormat(int inFormat);
 
 /* Qualify */
-int ax9PrintReady(const char *inputFileName, X9Parameters *param);
 int ax9PrintReadyEx(const char *inputFileName, X9Parameters *param, X9Parameters2 *param2);
 int ax9ExchangeReady3(const char *inputFileName, X9Parameters *param, X9Parameters2 *param2);
 int ax9ExchangeReady4(const char *fileName, X9Parameters *param, X9Parameters2 *param2, X9ExchangeParameters *toughparam);
@@ -261,7 +260,6 @@ int ax9ReturnToForwardItem(const char *fileName, X9Parameters *param, X9Conversi
 int ax9ReturnToForwardFindList(const char *fileName, X9Parameters *param, X9Conversions *conversions);
 
 /* MICR and account parsing */
-int ax9MicrParseold(const char *source, const char *char_translator, char *auxOnus, char *epc, char *route, char *onus, char *amount);
 int ax9MicrParse(const char *source, const char *char_translator, char *auxOnus, char *epc, char *route, char *onus, char *amount);
 int ax9AccountParse(X9Parameters *param, char *onusField, int nSizeOnus, char *auxOnusField, int nSizeAux, char *accountField,
     int nSizeAccount, char *notAccountField, int nSizeNotAccount, int *accountType, int nSizeAccountType);

@@ -36,7 +36,7 @@ int ax9MessageText(int messageNumber, X9Parameters *param)
     return X9_OK;
 }
 
-/* ---- licence: the stand-in grants none (DESIGN.md section 4) ---- */
+/* ---- licence: the stand-in grants none ---- */
 int ax9GetLicenseInfo(int *nExpdate, NativeLicData *lic)
 {
     memset(lic, 0, sizeof *lic);

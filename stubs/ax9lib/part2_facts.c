@@ -117,13 +117,6 @@ int ax9PrintReadyEx(const char *inputFileName, X9Parameters *param, X9Parameters
     return rc != X9_OK ? rc : bad ? X9_IMAGEMISSING : diffs ? X9_NOTBALANCED : X9_OK;
 }
 
-int ax9PrintReady(const char *inputFileName, X9Parameters *param)
-{
-    X9Parameters2 p2;
-    memset(&p2, 0, sizeof p2);
-    return ax9PrintReadyEx(inputFileName, param, &p2);
-}
-
 /* X9CorrectType has only its default, the correction the part 1 list is made for. */
 int ax9NotCorrectablePickListEx(const char *fileName, X9Parameters *param, int correctType)
 {

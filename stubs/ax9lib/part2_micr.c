@@ -48,11 +48,6 @@ int ax9MicrParse(const char *source, const char *char_translator, char *auxOnus,
     return X9_OK;
 }
 
-int ax9MicrParseold(const char *source, const char *char_translator, char *auxOnus, char *epc, char *route, char *onus, char *amount)
-{
-    return ax9MicrParse(source, char_translator, auxOnus, epc, route, onus, amount);
-}
-
 /* formatData (szData), when given, is a mask laid over the on-us field whose 'A's mark the
  * account's characters; without one the account is the longest part between on-us symbols. The
  * rest of the field is the not-account part. accountType: 0 no account, 1 personal (no auxiliary

@@ -1,4 +1,3 @@
-/* CORE READY */
 /* x9rec.h: the record core of the stand-in for the native X9 engine (see ax9lib.h).
  * A file is read whole into memory; its character data is held in ASCII whatever the file's
  * code page (image data and digital signatures of type 52 records are never translated), and
