@@ -938,7 +938,7 @@ Partial Public Class MainForm
         'B_OpIRDMicrMismatch
         '
         Me.B_OpIRDMicrMismatch.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpIRDMicrMismatch.Location = New System.Drawing.Point(139, 34)
+        Me.B_OpIRDMicrMismatch.Location = New System.Drawing.Point(12, 34)
         Me.B_OpIRDMicrMismatch.Name = "B_OpIRDMicrMismatch"
         Me.B_OpIRDMicrMismatch.Size = New System.Drawing.Size(139, 24)
         Me.B_OpIRDMicrMismatch.TabIndex = 6
@@ -948,7 +948,7 @@ Partial Public Class MainForm
         'B_OpMICRMismatch
         '
         Me.B_OpMICRMismatch.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpMICRMismatch.Location = New System.Drawing.Point(139, 14)
+        Me.B_OpMICRMismatch.Location = New System.Drawing.Point(12, 14)
         Me.B_OpMICRMismatch.Name = "B_OpMICRMismatch"
         Me.B_OpMICRMismatch.Size = New System.Drawing.Size(139, 24)
         Me.B_OpMICRMismatch.TabIndex = 5
@@ -958,7 +958,7 @@ Partial Public Class MainForm
         'B_OpType
         '
         Me.B_OpType.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpType.Location = New System.Drawing.Point(112, 14)
+        Me.B_OpType.Location = New System.Drawing.Point(12, 14)
         Me.B_OpType.Name = "B_OpType"
         Me.B_OpType.Size = New System.Drawing.Size(57, 24)
         Me.B_OpType.TabIndex = 26
@@ -968,7 +968,7 @@ Partial Public Class MainForm
         'B_OpBalance
         '
         Me.B_OpBalance.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpBalance.Location = New System.Drawing.Point(139, 14)
+        Me.B_OpBalance.Location = New System.Drawing.Point(75, 14)
         Me.B_OpBalance.Name = "B_OpBalance"
         Me.B_OpBalance.Size = New System.Drawing.Size(131, 24)
         Me.B_OpBalance.TabIndex = 25
@@ -978,7 +978,7 @@ Partial Public Class MainForm
         'B_OpCorners
         '
         Me.B_OpCorners.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpCorners.Location = New System.Drawing.Point(139, 139)
+        Me.B_OpCorners.Location = New System.Drawing.Point(12, 139)
         Me.B_OpCorners.Name = "B_OpCorners"
         Me.B_OpCorners.Size = New System.Drawing.Size(140, 24)
         Me.B_OpCorners.TabIndex = 9
@@ -988,7 +988,7 @@ Partial Public Class MainForm
         'B_OpImageSkew
         '
         Me.B_OpImageSkew.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpImageSkew.Location = New System.Drawing.Point(139, 119)
+        Me.B_OpImageSkew.Location = New System.Drawing.Point(12, 119)
         Me.B_OpImageSkew.Name = "B_OpImageSkew"
         Me.B_OpImageSkew.Size = New System.Drawing.Size(140, 24)
         Me.B_OpImageSkew.TabIndex = 8
@@ -998,7 +998,7 @@ Partial Public Class MainForm
         'B_OpSpotNoise
         '
         Me.B_OpSpotNoise.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpSpotNoise.Location = New System.Drawing.Point(139, 99)
+        Me.B_OpSpotNoise.Location = New System.Drawing.Point(12, 99)
         Me.B_OpSpotNoise.Name = "B_OpSpotNoise"
         Me.B_OpSpotNoise.Size = New System.Drawing.Size(140, 24)
         Me.B_OpSpotNoise.TabIndex = 7
@@ -1008,7 +1008,7 @@ Partial Public Class MainForm
         'B_OpImageDarkness
         '
         Me.B_OpImageDarkness.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpImageDarkness.Location = New System.Drawing.Point(139, 79)
+        Me.B_OpImageDarkness.Location = New System.Drawing.Point(12, 79)
         Me.B_OpImageDarkness.Name = "B_OpImageDarkness"
         Me.B_OpImageDarkness.Size = New System.Drawing.Size(140, 24)
         Me.B_OpImageDarkness.TabIndex = 6
@@ -1018,7 +1018,7 @@ Partial Public Class MainForm
         'B_OpDecompression
         '
         Me.B_OpDecompression.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpDecompression.Location = New System.Drawing.Point(139, 59)
+        Me.B_OpDecompression.Location = New System.Drawing.Point(12, 59)
         Me.B_OpDecompression.Name = "B_OpDecompression"
         Me.B_OpDecompression.Size = New System.Drawing.Size(140, 24)
         Me.B_OpDecompression.TabIndex = 4
@@ -1028,7 +1028,7 @@ Partial Public Class MainForm
         'B_OpDimensions
         '
         Me.B_OpDimensions.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpDimensions.Location = New System.Drawing.Point(139, 39)
+        Me.B_OpDimensions.Location = New System.Drawing.Point(12, 39)
         Me.B_OpDimensions.Name = "B_OpDimensions"
         Me.B_OpDimensions.Size = New System.Drawing.Size(140, 24)
         Me.B_OpDimensions.TabIndex = 3
@@ -1038,7 +1038,7 @@ Partial Public Class MainForm
         'B_OpCompSize
         '
         Me.B_OpCompSize.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpCompSize.Location = New System.Drawing.Point(139, 19)
+        Me.B_OpCompSize.Location = New System.Drawing.Point(12, 19)
         Me.B_OpCompSize.Name = "B_OpCompSize"
         Me.B_OpCompSize.Size = New System.Drawing.Size(140, 24)
         Me.B_OpCompSize.TabIndex = 2
@@ -1123,7 +1123,7 @@ Partial Public Class MainForm
         'B_OpBadChars
         '
         Me.B_OpBadChars.Font = New System.Drawing.Font("Tahoma", 8.25!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
-        Me.B_OpBadChars.Location = New System.Drawing.Point(139, 34)
+        Me.B_OpBadChars.Location = New System.Drawing.Point(12, 34)
         Me.B_OpBadChars.Name = "B_OpBadChars"
         Me.B_OpBadChars.Size = New System.Drawing.Size(129, 24)
         Me.B_OpBadChars.TabIndex = 27
