@@ -82,12 +82,6 @@ Public Class CommandLineTests
             "70" & "0001" & "000000009999" & "000000001000" & "00000",
             "90" & "000001" & "00000001" & "00000000001000" & "000000000",
             "99" & "000001" & "00000007" & "00000001" & "0000000000001000"}
-        Using oFile As FileStream = File.Create(strPath)
-            For Each strRecord As String In aRecords
-                Dim aData() As Byte = Encoding.ASCII.GetBytes(strRecord.PadRight(80))
-                oFile.Write({0, 0, 0, CByte(aData.Length)}, 0, 4)
-                oFile.Write(aData, 0, aData.Length)
-            Next
-        End Using
+        WriteRecords(strPath, aRecords.Select(Function(strRecord) Encoding.ASCII.GetBytes(strRecord.PadRight(80))))
     End Sub
 End Class

@@ -488,13 +488,6 @@ Public Class GuiOperationTests
         Add("70" & nItems.ToString("D4") & If(strBundleTotal, nTotal.ToString("D12")) & nTotal.ToString("D12") & (2 * nItems).ToString("D5"))
         Add("90" & "000001" & nItems.ToString("D8") & nTotal.ToString("D14") & (2 * nItems).ToString("D9") & "ECE BANK".PadRight(18) & "20240131")
         Add("99" & "000001" & (aRecords.Count + 1).ToString("D8") & nItems.ToString("D8") & nTotal.ToString("D16") & "CONTACT".PadRight(14) & "5551234567")
-        Using oFile As FileStream = File.Create(strPath)
-            For Each aRecord As Byte() In aRecords
-                Dim aLength() As Byte = BitConverter.GetBytes(aRecord.Length)
-                Array.Reverse(aLength)
-                oFile.Write(aLength, 0, 4)
-                oFile.Write(aRecord, 0, aRecord.Length)
-            Next
-        End Using
+        WriteRecords(strPath, aRecords)
     End Sub
 End Class

@@ -26,12 +26,7 @@ Friend Module MenuTestFiles
         aRecords.Add("700001" & (nItems * 1000).ToString("D12") & "00000000000000000")
         aRecords.Add("90000001" & nItems.ToString("D8") & (nItems * 1000).ToString("D14") & "000000000")
         aRecords.Add("99000001" & (nItems + 6).ToString("D8") & nItems.ToString("D8") & (nItems * 1000).ToString("D16"))
-        Using oFile As FileStream = File.Create(strPath)
-            For Each strRecord As String In aRecords
-                oFile.Write({0, 0, 0, 80}, 0, 4)
-                oFile.Write(Encoding.ASCII.GetBytes(strRecord.PadRight(80)), 0, 80)
-            Next
-        End Using
+        WriteRecords(strPath, aRecords.Select(Function(strRecord) Encoding.ASCII.GetBytes(strRecord.PadRight(80))))
         Return strPath
     End Function
 

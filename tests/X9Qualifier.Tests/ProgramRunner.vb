@@ -27,6 +27,20 @@ Friend Module ProgramRunner
         Return Path.Combine(strHome, ".config", "MelsaRia", "X9Qualifier")
     End Function
 
+    ''' <summary>
+    ''' Writes an X9.37 file: each record after its length, 4 bytes big-endian.
+    ''' </summary>
+    Public Sub WriteRecords(ByVal strPath As String, ByVal aRecords As IEnumerable(Of Byte()))
+        Using oFile As FileStream = File.Create(strPath)
+            For Each aRecord As Byte() In aRecords
+                Dim aLength() As Byte = BitConverter.GetBytes(aRecord.Length)
+                Array.Reverse(aLength)
+                oFile.Write(aLength, 0, 4)
+                oFile.Write(aRecord, 0, aRecord.Length)
+            Next
+        End Using
+    End Sub
+
     Public Function ReadLog(ByVal strHome As String) As String
         Return File.ReadAllText(Path.Combine(SettingsFolder(strHome), "X9Qualifier.log"))
     End Function
