@@ -108,6 +108,27 @@ Public Class CommandLineJobTests
     End Sub
 
     ''' <summary>
+    ''' The item, a personal check (its auxiliary on-us is blank), gets the 2.00 x 1.00 in gray TIFF
+    ''' as its front image. The INI's minimum widths differ from its minimum heights: the engine is
+    ''' given the minimum width, and measures the personal check against its own minimum width.
+    ''' </summary>
+    <Fact>
+    Public Sub TestFileMeasuresImagesAgainstTheMinimumWidthsOfTheSettings()
+        Dim aImage() As Byte = File.ReadAllBytes(WriteGrayTiff())
+        Dim aData() As Byte = File.ReadAllBytes(m_strSource)
+        Dim oRecords As List(Of Byte()) = Enumerable.Range(0, aData.Length \ 84).Select(Function(n) Slice(aData, Offset(n, 1), 80)).ToList()
+        oRecords.InsertRange(4, {System.Text.Encoding.ASCII.GetBytes("50".PadRight(80)),
+                                 System.Text.Encoding.ASCII.GetBytes("52" & Space(99) & "0000" & "00000" & aImage.Length.ToString("D7")).Concat(aImage).ToArray()})
+        WriteRecords(m_strSource, oRecords)
+        File.AppendAllLines(m_strINI, {"OpDimensions=Yes", "DimMinWidth=5", "DimMinHeight=2", "PCDimMinWidth=3", "PCDimMinHeight=0.5"})
+
+        Assert.Equal(151, RunProgram(m_strHome, {}, "TestFile", m_strSource, "-i", m_strINI))
+        Dim strReport As String = File.ReadAllText(Path.Combine(m_strWork, "day1.x937.xml"))
+        Assert.Contains("minWidth=""5.00"" minHeight=""2.00""", strReport)
+        Assert.Contains("front image is 2.00 x 1.00 in, outside 3.00-6.25 x 0.50-4.52 in (personal check)", strReport)
+    End Sub
+
+    ''' <summary>
     ''' ASCII with big-endian lengths becomes the INI's EBCDIC with Intel lengths, and the bundle
     ''' control gets the items' total; the library's log of the run is copied to the results.
     ''' </summary>
