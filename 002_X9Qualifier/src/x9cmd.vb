@@ -59,18 +59,17 @@ Public Class x9cmd
             arg = TempCommandArray(r).ToLower
             s = arg.Length
 
-            ' Elements with a colon, backslash or dot are kept whole as paths. Other elements lose
-            ' every space, so an unquoted stretch becomes one token, and empty ones are dropped.
+            ' Elements with a colon, backslash or dot are kept whole as paths. An unquoted stretch
+            ' (an even element, or one that starts with a space) is split at its spaces, so
+            ' "-v ucd" gives two tokens, and empty pieces are dropped.
             If (arg.Contains(":") Or arg.Contains("\") Or arg.Contains(".")) Then
                 CommandArray(argskip) = arg
                 argskip += 1
-            ElseIf arg.StartsWith(" ") Then
-                arg = arg.Replace(" ", "")
-                s = arg.Length
-                If s > 0 Then
-                    CommandArray(argskip) = arg
+            ElseIf r Mod 2 = 0 OrElse arg.StartsWith(" ") Then
+                For Each strToken As String In arg.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+                    CommandArray(argskip) = strToken
                     argskip += 1
-                End If
+                Next
             Else
                 If s > 0 Then
                     CommandArray(argskip) = arg
@@ -155,7 +154,7 @@ Public Class x9cmd
                             Exit Select
                         End If
 
-                        If IO.File.Exists(CommandArray(r)) Then
+                        If IO.File.Exists(CommandArray(r + 1)) Then
                             bValid = False
                             Exit Select
                         End If

@@ -25,10 +25,22 @@ Public Class X9cmdTests
     End Function
 
     ''' <summary>
-    ''' Writes the records (digits and spaces only) in ASCII or EBCDIC, with big- or little-endian
-    ''' lengths, runs the analysis and returns the CSV's lines.
+    ''' Runs x9cmd on a command line and returns its status: 2 once the command has parsed and the
+    ''' licence check stops it, 0 when the command does not parse.
     ''' </summary>
-    Private Shared Function Analyze(ByVal strRecords() As String, ByVal bEbcdic As Boolean, ByVal bIntel As Boolean) As String()
+    Private Shared Function Run(ByVal strCommand As String, ByRef cmd As X9Qualifier.x9cmd) As Integer
+        Dim x9lib As MelsaRia.X9Lib.IX9Lib = New MelsaRia.X9Lib.X9qLib()
+        Dim nStatus As Integer
+        cmd = New X9Qualifier.x9cmd(strCommand, 1, IntPtr.Zero, IntPtr.Zero, x9lib, nStatus)
+        Return nStatus
+    End Function
+
+    ''' <summary>
+    ''' Writes the records (digits and spaces only) in ASCII or EBCDIC, with big- or little-endian
+    ''' lengths, runs the analysis (under the standard oVersion, when given) and returns the CSV's
+    ''' lines; bOpens is what Open must return.
+    ''' </summary>
+    Private Shared Function Analyze(ByVal strRecords() As String, ByVal bEbcdic As Boolean, ByVal bIntel As Boolean, Optional ByVal oVersion As Object = Nothing, Optional ByVal bOpens As Boolean = True) As String()
         Dim strSource As String = "x9cmd" & Guid.NewGuid().ToString("N") & ".x9"
         Dim strLog As String = strSource & ".csv"
         Using fs As FileStream = File.Create(strSource)
@@ -44,12 +56,13 @@ Public Class X9cmdTests
             Next
         End Using
 
-        Dim x9lib As MelsaRia.X9Lib.IX9Lib = New MelsaRia.X9Lib.X9qLib()
-        Dim nStatus As Integer
-        Dim cmd As New X9Qualifier.x9cmd("""" & strSource & """", 1, IntPtr.Zero, IntPtr.Zero, x9lib, nStatus)
-        Assert.Equal(2, nStatus)
+        Dim cmd As X9Qualifier.x9cmd = Nothing
+        Assert.Equal(2, Run("""" & strSource & """", cmd))
         Dim args As New Dictionary(Of String, Object) From {{"src", strSource}, {"ana", strLog}}
-        Assert.True(cmd.Open(args))
+        If oVersion IsNot Nothing Then
+            args.Add("ver", oVersion)
+        End If
+        Assert.Equal(bOpens, cmd.Open(args))
         Assert.True(File.Exists(strLog & ".sem"))
         Dim lines() As String = File.ReadAllLines(strLog)
         For Each strFile As String In {strSource, strLog, strLog & ".sem"}
@@ -71,5 +84,22 @@ Public Class X9cmdTests
         Dim lines() As String = Analyze(Records("000000001000", "1110 0025"), True, True)
         Assert.Equal(2, lines.Length)
         Assert.Contains("""Immediate Destination Routing Number"",""The field must hold digits only"",""1110 0025""", lines(1))
+    End Sub
+
+    ''' <summary>
+    ''' An option and its value in one unquoted stretch are two tokens; an output file that exists
+    ''' already is refused, so that command does not parse.
+    ''' </summary>
+    <Fact>
+    Public Sub CommandTakesAnUnquotedVersionAndRefusesAnExistingOutput()
+        Dim strSource As String = "x9cmd" & Guid.NewGuid().ToString("N") & ".x9"
+        Dim cmd As X9Qualifier.x9cmd = Nothing
+        File.WriteAllText(strSource, "")
+        Try
+            Assert.Equal(2, Run(" -v ucd """ & strSource & """", cmd))
+            Assert.Equal(0, Run(" -o """ & strSource & """ """ & strSource & """", cmd))
+        Finally
+            File.Delete(strSource)
+        End Try
     End Sub
 End Class
