@@ -240,8 +240,7 @@ Public Class x9cmd
 
         arg = args("src")
 
-        ' Open returns True whenever src is present, even if opening, parsing or logging threw
-        ' inside it.
+        ' Open returns False when the file does not open or opening, parsing or logging throws.
         If Open(args) = False Then
             arg = "There was a problem during format analysis. "
             x9qobj.LogMessage(arg)
@@ -362,6 +361,8 @@ SkipCommands:
                 m_file.SetVersion(parameters("ver"))
             End If
 
+            ' Messages reported while the file is opened and parsed are collected too.
+            logItems = New List(Of x9View.AnalyzeLogItem)
             Dim uc As x9View.UserContext = New x9View.UserContext
             Try
                 ' will strip ECCs from base, and CheckSum from many...
@@ -378,9 +379,6 @@ SkipCommands:
 
                     ' order the attributes
                     ordered = New List(Of x9View.LogColumn)
-                    ' Only items logged after this list is created, those from Analyze, reach the
-                    ' CSV.
-                    logItems = New List(Of x9View.AnalyzeLogItem)
                     Dim r As Integer
                     ' Picks columns in display order. For index r it takes the column whose
                     ' m_displayIndex is r, unless that is the type column, and skips an index no
@@ -436,10 +434,8 @@ SkipCommands:
                 End If
 
             Catch exc As Exception
-                ' do nothing
+                flag = False
             End Try
-
-            flag = True
         End If
         Return flag
     End Function

@@ -87,6 +87,17 @@ Public Class X9cmdTests
     End Sub
 
     ''' <summary>
+    ''' The free version may not open an X9.100-180 file: the message reported while opening is a
+    ''' line of the CSV, and Open returns False.
+    ''' </summary>
+    <Fact>
+    Public Sub AnalyzeReportsAFileThatDoesNotOpen()
+        Dim lines() As String = Analyze(Records("000000001000"), False, False, x9View.StandardsVersion.k_X9_100_180_2006, False)
+        Assert.Equal(2, lines.Length)
+        Assert.Equal("""Error"","""","""","""",""X9.100-180 files need a licence"",""""", lines(1))
+    End Sub
+
+    ''' <summary>
     ''' An option and its value in one unquoted stretch are two tokens; an output file that exists
     ''' already is refused, so that command does not parse.
     ''' </summary>
