@@ -19,7 +19,7 @@ Public Class x9cmd
     ''' <summary>
     ''' Runs the whole command inside the constructor. nStatus returns 0 on success, 1 if AmpLM
     ''' cannot start, 2 without a license or with zero items, 3 after a cancel, and 4 if processing
-    ''' starts but Open returns False.
+    ''' starts but Open or Save returns False.
     ''' </summary>
     Public Sub New(ByVal CommandLineInput As String, ByVal nArgCount As Integer, ByVal hInstance As IntPtr, ByVal hWnd As IntPtr, ByRef x9qCOMobj As MelsaRia.X9Lib.IX9Lib, ByRef nStatus As Integer)
 
@@ -245,9 +245,11 @@ Public Class x9cmd
             arg = "There was a problem during format analysis. "
             x9qobj.LogMessage(arg)
         Else
-            ' Setting 0 here replaces a 3 that UpdateProgress may have set during Open. Only a
-            ' zero item count then changes it, to 2.
-            m_nStatus = 0
+            ' A 3 that UpdateProgress set during Open (a cancel) is kept. Otherwise a zero item count
+            ' changes the 0 to 2.
+            If m_nStatus <> 3 Then
+                m_nStatus = 0
+            End If
             arg = m_file.ItemCount.ToString()
 
 
@@ -284,7 +286,11 @@ Public Class x9cmd
 
             If args.ContainsKey("dst") = True Then
                 If Save(args) = False Then
-                    ' uh-oh
+                    arg = "There was a problem writing the format analysis output file. "
+                    x9qobj.LogMessage(arg)
+                    If m_nStatus <> 3 Then
+                        m_nStatus = 4
+                    End If
                 End If
             End If
         End If
