@@ -417,10 +417,10 @@ SkipCommands:
 
                     For Each item As x9View.AnalyzeLogItem In logItems
 
-                        Dim lineText As String = x9View.LogColumn.GetText(item, ordered(0).m_guid, mySettings.UseAbsoluteIndices)
+                        Dim lineText As String = x9View.LogColumn.GetText(item, ordered(0).m_guid, mySettings.UseAbsoluteIndices).Replace("""", """""")
                         m_analysisLog.Write("""" + lineText + """")
                         For r = 1 To ordered.Count - 1
-                            lineText = x9View.LogColumn.GetText(item, ordered(r).m_guid, mySettings.UseAbsoluteIndices)
+                            lineText = x9View.LogColumn.GetText(item, ordered(r).m_guid, mySettings.UseAbsoluteIndices).Replace("""", """""")
                             m_analysisLog.Write(",""" + lineText + """" + "")
                         Next
 
