@@ -19,7 +19,7 @@ Public Class x9cmd
     ''' <summary>
     ''' Runs the whole command inside the constructor. nStatus returns 0 on success, 1 if AmpLM
     ''' cannot start, 2 without a license or with zero items, 3 after a cancel, and 4 if processing
-    ''' starts but Open returns False.
+    ''' starts but Open or Save returns False.
     ''' </summary>
     Public Sub New(ByVal CommandLineInput As String, ByVal nArgCount As Integer, ByVal hInstance As IntPtr, ByVal hWnd As IntPtr, ByRef x9qCOMobj As MelsaRia.X9Lib.IX9Lib, ByRef nStatus As Integer)
 
@@ -59,18 +59,17 @@ Public Class x9cmd
             arg = TempCommandArray(r).ToLower
             s = arg.Length
 
-            ' Elements with a colon, backslash or dot are kept whole as paths. Other elements lose
-            ' every space, so an unquoted stretch becomes one token, and empty ones are dropped.
+            ' Elements with a colon, backslash or dot are kept whole as paths. An unquoted stretch
+            ' (an even element, or one that starts with a space) is split at its spaces, so
+            ' "-v ucd" gives two tokens, and empty pieces are dropped.
             If (arg.Contains(":") Or arg.Contains("\") Or arg.Contains(".")) Then
                 CommandArray(argskip) = arg
                 argskip += 1
-            ElseIf arg.StartsWith(" ") Then
-                arg = arg.Replace(" ", "")
-                s = arg.Length
-                If s > 0 Then
-                    CommandArray(argskip) = arg
+            ElseIf r Mod 2 = 0 OrElse arg.StartsWith(" ") Then
+                For Each strToken As String In arg.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)
+                    CommandArray(argskip) = strToken
                     argskip += 1
-                End If
+                Next
             Else
                 If s > 0 Then
                     CommandArray(argskip) = arg
@@ -155,7 +154,7 @@ Public Class x9cmd
                             Exit Select
                         End If
 
-                        If IO.File.Exists(CommandArray(r)) Then
+                        If IO.File.Exists(CommandArray(r + 1)) Then
                             bValid = False
                             Exit Select
                         End If
@@ -241,15 +240,16 @@ Public Class x9cmd
 
         arg = args("src")
 
-        ' Open returns True whenever src is present, even if opening, parsing or logging threw
-        ' inside it.
+        ' Open returns False when the file does not open or opening, parsing or logging throws.
         If Open(args) = False Then
             arg = "There was a problem during format analysis. "
             x9qobj.LogMessage(arg)
         Else
-            ' Setting 0 here replaces a 3 that UpdateProgress may have set during Open. Only a
-            ' zero item count then changes it, to 2.
-            m_nStatus = 0
+            ' A 3 that UpdateProgress set during Open (a cancel) is kept. Otherwise a zero item count
+            ' changes the 0 to 2.
+            If m_nStatus <> 3 Then
+                m_nStatus = 0
+            End If
             arg = m_file.ItemCount.ToString()
 
 
@@ -286,7 +286,11 @@ Public Class x9cmd
 
             If args.ContainsKey("dst") = True Then
                 If Save(args) = False Then
-                    ' uh-oh
+                    arg = "There was a problem writing the format analysis output file. "
+                    x9qobj.LogMessage(arg)
+                    If m_nStatus <> 3 Then
+                        m_nStatus = 4
+                    End If
                 End If
             End If
         End If
@@ -363,6 +367,8 @@ SkipCommands:
                 m_file.SetVersion(parameters("ver"))
             End If
 
+            ' Messages reported while the file is opened and parsed are collected too.
+            logItems = New List(Of x9View.AnalyzeLogItem)
             Dim uc As x9View.UserContext = New x9View.UserContext
             Try
                 ' will strip ECCs from base, and CheckSum from many...
@@ -379,9 +385,6 @@ SkipCommands:
 
                     ' order the attributes
                     ordered = New List(Of x9View.LogColumn)
-                    ' Only items logged after this list is created, those from Analyze, reach the
-                    ' CSV.
-                    logItems = New List(Of x9View.AnalyzeLogItem)
                     Dim r As Integer
                     ' Picks columns in display order. For index r it takes the column whose
                     ' m_displayIndex is r, unless that is the type column, and skips an index no
@@ -414,10 +417,10 @@ SkipCommands:
 
                     For Each item As x9View.AnalyzeLogItem In logItems
 
-                        Dim lineText As String = x9View.LogColumn.GetText(item, ordered(0).m_guid, mySettings.UseAbsoluteIndices)
+                        Dim lineText As String = x9View.LogColumn.GetText(item, ordered(0).m_guid, mySettings.UseAbsoluteIndices).Replace("""", """""")
                         m_analysisLog.Write("""" + lineText + """")
                         For r = 1 To ordered.Count - 1
-                            lineText = x9View.LogColumn.GetText(item, ordered(r).m_guid, mySettings.UseAbsoluteIndices)
+                            lineText = x9View.LogColumn.GetText(item, ordered(r).m_guid, mySettings.UseAbsoluteIndices).Replace("""", """""")
                             m_analysisLog.Write(",""" + lineText + """" + "")
                         Next
 
@@ -437,10 +440,8 @@ SkipCommands:
                 End If
 
             Catch exc As Exception
-                ' do nothing
+                flag = False
             End Try
-
-            flag = True
         End If
         Return flag
     End Function
