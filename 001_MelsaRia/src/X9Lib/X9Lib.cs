@@ -1836,9 +1836,9 @@ namespace MelsaRia.X9Lib
                 param.nBundle = bundle;
                 param.nItem = item;
                 StringBuilder sb;
-                // Clears the auxiliary name to an empty 304-character buffer, so the auxFileName
-                // assigned above is replaced before the engine call.
-                axString.InitStr(304, ref param.szAuxFileName, out sb);
+                // The auxiliary name goes to the engine in a 304-character buffer, which the
+                // engine may fill with the name of the file it writes.
+                axString.InitStr(auxFileName, 304, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9CopyItem(fileName, ref param);
             }
@@ -1891,7 +1891,7 @@ namespace MelsaRia.X9Lib
                 param.nBundle = bundle;
                 param.nItem = item;
                 StringBuilder sb;
-                axString.InitStr(304, ref param.szAuxFileName, out sb);
+                axString.InitStr(auxFileName, 304, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9DeleteItem(fileName, ref param);
             }
