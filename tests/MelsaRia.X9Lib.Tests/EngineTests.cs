@@ -59,6 +59,12 @@ namespace MelsaRia.X9Lib.Tests
             Assert.Contains("first message", text);
             Assert.DoesNotContain("second message", text);
             Assert.Contains("an error", text);
+
+            string file = B.Standard(100).Write(Path.Combine(dir, "a.x9"));
+            var quiet = new X9Lib { WorkingDirectory = dir, EnableLogging = false };
+            Assert.Equal(X9Result.Success, quiet.GetItemsInFile(file, out _, out _, out _, out _));
+            Assert.False(quiet.EnableLogging);
+            Assert.False(File.Exists(Path.Combine(dir, "a.log")));
         }
     }
 }

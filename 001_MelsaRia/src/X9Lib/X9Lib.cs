@@ -59,7 +59,8 @@ namespace MelsaRia.X9Lib
             FederalFormat = false;
             AnalysisFile = "";
             ProgressStatus = X9ProgressStatus.Go;
-            EnableLogging = false;
+            // Logging is on unless the caller turns it off; the program reads the per-input log.
+            EnableLogging = true;
             SourcePickFile = "";
 
             ShowProgressDialog = false;
@@ -582,11 +583,6 @@ namespace MelsaRia.X9Lib
                     return;
                 if (!System.IO.Directory.Exists(WorkingDirectory))
                     return;
-
-                // Writing any log line turns EnableLogging on for the rest of this instance's
-                // life. Later LogX9Parameters calls will then produce output even if the caller
-                // never enabled logging.
-                EnableLogging = true;
 
                 // Don't want to write LogFile to input directories
                 string logFileName = System.IO.Path.Combine(WorkingDirectory, System.IO.Path.GetFileName(LogFile));
