@@ -214,6 +214,7 @@ namespace MelsaRia.X9Lib
                                         if (iRet != 0)
                                         {
                                             oAmpLib.ampFreeImage(ref wTemp2);
+                                            wTemp2 = IntPtr.Zero;
                                             break;
                                         }
                                     }
@@ -239,7 +240,9 @@ namespace MelsaRia.X9Lib
                                     if (iRet != 0)
                                     {
                                         oAmpLib.ampFreeImage(ref wTemp);
+                                        wTemp = IntPtr.Zero;
                                         oAmpLib.ampFreeImage(ref wImg);
+                                        wImg = IntPtr.Zero;
                                         break;
                                     }
                                     iRet = oAmpLib.ampFreeImage(ref wImg);
