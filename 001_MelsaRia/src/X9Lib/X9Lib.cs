@@ -778,7 +778,7 @@ namespace MelsaRia.X9Lib
             if ((object)extra != null)
             {
                 LogToFile(filename, "X9 Extra Parameters: ", i);
-                LogToFile(filename, "      szPickFileTwo = %s\r\n", extra.szPickFileTwo);
+                LogToFile(filename, "      szPickFileTwo = {0}", extra.szPickFileTwo);
             }
             else
             {
