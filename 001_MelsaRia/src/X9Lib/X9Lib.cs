@@ -59,7 +59,8 @@ namespace MelsaRia.X9Lib
             FederalFormat = false;
             AnalysisFile = "";
             ProgressStatus = X9ProgressStatus.Go;
-            EnableLogging = false;
+            // Logging is on unless the caller turns it off; the program reads the per-input log.
+            EnableLogging = true;
             SourcePickFile = "";
 
             ShowProgressDialog = false;
@@ -583,11 +584,6 @@ namespace MelsaRia.X9Lib
                 if (!System.IO.Directory.Exists(WorkingDirectory))
                     return;
 
-                // Writing any log line turns EnableLogging on for the rest of this instance's
-                // life. Later LogX9Parameters calls will then produce output even if the caller
-                // never enabled logging.
-                EnableLogging = true;
-
                 // Don't want to write LogFile to input directories
                 string logFileName = System.IO.Path.Combine(WorkingDirectory, System.IO.Path.GetFileName(LogFile));
 
@@ -782,7 +778,7 @@ namespace MelsaRia.X9Lib
             if ((object)extra != null)
             {
                 LogToFile(filename, "X9 Extra Parameters: ", i);
-                LogToFile(filename, "      szPickFileTwo = %s\r\n", extra.szPickFileTwo);
+                LogToFile(filename, "      szPickFileTwo = {0}", extra.szPickFileTwo);
             }
             else
             {
@@ -1836,9 +1832,9 @@ namespace MelsaRia.X9Lib
                 param.nBundle = bundle;
                 param.nItem = item;
                 StringBuilder sb;
-                // Clears the auxiliary name to an empty 304-character buffer, so the auxFileName
-                // assigned above is replaced before the engine call.
-                axString.InitStr(304, ref param.szAuxFileName, out sb);
+                // The auxiliary name goes to the engine in a 304-character buffer, which the
+                // engine may fill with the name of the file it writes.
+                axString.InitStr(auxFileName, 304, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9CopyItem(fileName, ref param);
             }
@@ -1891,7 +1887,7 @@ namespace MelsaRia.X9Lib
                 param.nBundle = bundle;
                 param.nItem = item;
                 StringBuilder sb;
-                axString.InitStr(304, ref param.szAuxFileName, out sb);
+                axString.InitStr(auxFileName, 304, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9DeleteItem(fileName, ref param);
             }
