@@ -35,6 +35,7 @@ Partial Public Class MainForm
         Dim FileProgressCount As Integer = 0
         Dim extCheck As Integer = 0
         Dim fileCount As Integer = 0
+        Dim nFailedValue As Integer = 0
 
         Dim doConvert As String = ""
         If doRepair = 0 Then
@@ -121,11 +122,11 @@ Partial Public Class MainForm
             Exit Sub
         End If
         ' A destination with a base name but no extension is taken as a folder. That name is
-        ' appended to the directory part with a separator, and the base is cleared, so the
-        ' single-file branch falls back to the source file name. CorrectTIFFViewDestination
-        ' repeats this rule and must stay in step with it.
+        ' joined to the directory part (the closing separator is added below), and the base is
+        ' cleared, so the single-file branch falls back to the source file name.
+        ' CorrectTIFFViewDestination repeats this rule and must stay in step with it.
         If strCorrectorDestExtension.Length = 0 AndAlso strCorrectorDestBase.Length > 0 Then
-            strCorrectorDestPath = System.IO.Path.Combine(strCorrectorDestPath, strCorrectorDestBase) + "\"
+            strCorrectorDestPath = System.IO.Path.Combine(strCorrectorDestPath, strCorrectorDestBase)
             strCorrectorDestBase = ""
         End If
         nDestLength = strCorrectorDestPath.Length
@@ -155,17 +156,18 @@ Partial Public Class MainForm
             MessageBox.Show(ShowErrorMessage, operationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
-        ' With a wildcard source every output takes its input's file name, so a destination equal
-        ' to the source folder would put each result over the file it was read from. The
-        ' comparison ignores case, as Windows paths do.
-        If strCorrectorSourcePath.ToLower = strCorrectorDestPath.ToLower And strCorrectorSourceBase.Contains("*") Then
+        ' With a wildcard source (base "*" or extension ".*", as the folder branch below takes it)
+        ' every output takes its input's file name, so a destination equal to the source folder
+        ' would put each result over the file it was read from. The comparison ignores case, as
+        ' Windows paths do.
+        If strCorrectorSourcePath.ToLower = strCorrectorDestPath.ToLower And (strCorrectorSourceBase.Contains("*") Or strCorrectorSourceExtension = ".*") Then
             ShowErrorMessage = String.Format("The source and destination paths must be different. Please correct and try again.")
             MessageBox.Show(ShowErrorMessage, operationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
         End If
         ' In the single-file case, source and destination may not name the same file, compared
-        ' without regard to case.
-        If strCorrectorSourcePath.ToLower = strCorrectorDestPath.ToLower And strCorrectorSourceBase.ToLower = strCorrectorDestBase.ToLower And strCorrectorSourceExtension.ToLower = strCorrectorDestExtension.ToLower Then
+        ' without regard to case. An empty or "*" destination base takes the source file name.
+        If strCorrectorSourcePath.ToLower = strCorrectorDestPath.ToLower And (strCorrectorDestBase = "" Or strCorrectorDestBase = "*" Or (strCorrectorSourceBase.ToLower = strCorrectorDestBase.ToLower And strCorrectorSourceExtension.ToLower = strCorrectorDestExtension.ToLower)) Then
             ShowErrorMessage = String.Format("The source and destination files must be different. Please correct and try again.")
             MessageBox.Show(ShowErrorMessage, operationName, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Exit Sub
@@ -279,8 +281,6 @@ Partial Public Class MainForm
                     Try
                         ' process the correct/repair TIFF image
                         If doRepair = 0 Then
-                            ' nReturnValue is overwritten for each file, so the summary after the
-                            ' loop reflects the last file handed to the library.
                             nReturnValue = x9qobj.TIFFCorrect(CorrectInformationFile.FullName, strCorrectorDest, 1)
                         Else
                             nReturnValue = x9qobj.TIFFImageCorrect(CorrectInformationFile.FullName, strCorrectorDest, 1)
@@ -289,6 +289,9 @@ Partial Public Class MainForm
                         ' Set possible error condition!
                         nReturnValue = -1
                     End Try
+                    ' A failed file is kept for the summary after the loop, whatever the later
+                    ' files return.
+                    If nReturnValue <> 0 Then nFailedValue = nReturnValue
 
                     NewCorrectTIFFProgress.CorrectTIFFProgressCount.Text = "Image Number: " + Format(FileProgressCount)
                     ' DoEvents repaints the progress window and lets queued clicks run between
@@ -307,8 +310,9 @@ Partial Public Class MainForm
             NewCorrectTIFFProgress.Hide()
             NewCorrectTIFFProgress.Dispose()
 
-            ' If no file matched, nReturnValue is still 0 and the message reads "0 Files Completed
-            ' Successfully".
+            ' Unless the run was stopped, the summary shows the last file that failed. If no file
+            ' matched, nReturnValue is still 0 and the message reads "0 Files Completed Successfully".
+            If nReturnValue = 0 Then nReturnValue = nFailedValue
             If nReturnValue = 0 Then
                 ShowErrorMessage = "Conversion was successful."
                 T_QualifierStatus.Text = ShowErrorMessage
@@ -591,7 +595,7 @@ Partial Public Class MainForm
             strCorrectorDestBase = System.IO.Path.GetFileNameWithoutExtension(T_TIFFCorrectorDest.Text)
             strCorrectorDestExtension = System.IO.Path.GetExtension(T_TIFFCorrectorDest.Text)
             If strCorrectorDestExtension.Length = 0 AndAlso strCorrectorDestBase.Length > 0 Then
-                strCorrectorDestPath = System.IO.Path.Combine(strCorrectorDestPath, strCorrectorDestBase) + "\"
+                strCorrectorDestPath = System.IO.Path.Combine(strCorrectorDestPath, strCorrectorDestBase)
                 strCorrectorDestBase = ""
             End If
             nDestLength = strCorrectorDestPath.Length

@@ -238,6 +238,11 @@ Public Class GuiOperationTests
         Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
         Assert.False(File.Exists(strDestination))
         SetLicence(1, 2)
+        ' A destination folder alone takes the source's file name: the source's own folder is refused.
+        SetText("T_TIFFCorrectorDest", m_strHome & Path.DirectorySeparatorChar)
+        Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Assert.Equal(1, TiffTag(File.ReadAllBytes(strSource), 259))
+        SetText("T_TIFFCorrectorDest", strDestination)
         For Each bRepair As Boolean In {False, True}
             Check(bRepair, "B_TIFFCorrectRepairImages")
             Press("TIFFCorrectFiles", If(bRepair, "TIFF/JPEG Repair Files", "TIFF/JPEG Correct Files"))
@@ -265,6 +270,25 @@ Public Class GuiOperationTests
         Assert.Equal(strSource & "\*.*", ChooseFile("SourceTIFFCorrectPath", "Browse For Folder", "OK", Nothing, "T_TIFFCorrectorSource"))
         Assert.Equal(strDestination, ChooseFile("DestTIFFCorrectPath", "Browse For Folder", "OK", Nothing, "T_TIFFCorrectorDest"))
         SetLicence(1, 2)
+
+        ' "check1.*" takes every file of the folder too, so that folder is refused as the
+        ' destination, named as a folder or by a file in it.
+        SetText("T_TIFFCorrectorSource", Path.Combine(strSource, "check1.*"))
+        For Each strTo As String In {strSource, Path.Combine(strSource, "checks.tif")}
+            SetText("T_TIFFCorrectorDest", strTo)
+            Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Next
+        Assert.True(Directory.GetFiles(strSource).All(Function(f) TiffTag(File.ReadAllBytes(f), 259) = 1))
+
+        ' A file that is no image fails, the first of the folder's list: the run reports it.
+        SetText("T_TIFFCorrectorSource", strSource & "\*.*")
+        SetText("T_TIFFCorrectorDest", strDestination)
+        Dim strText As String = New DirectoryInfo(strSource).GetFiles()(0).FullName
+        File.WriteAllText(strText, "not an image")
+        Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Assert.StartsWith("Conversion failed with an error code of", Status())
+        File.WriteAllBytes(strText, Tiff(1400, 600, 1))
+        Array.ForEach(Directory.GetFiles(strDestination), AddressOf File.Delete)
 
         ' As the run shows "Correcting files ...", a click of Cancel is queued: it comes in when
         ' the run lets its window work, after the first file.
