@@ -206,6 +206,19 @@ Partial Public Class MainForm
                 strNotCorrectableList = strCorrectWorkDir & "\" & strSourceName & "_nc.lst"
                 x9qobj.PickFile = strNotCorrectableList
                 nResponse = x9qobj.CreateNotCorrectableList(strPickFile)
+                ' Without the list the run cannot tell which items correction can't mend, so it
+                ' stops with the library's message and turns the buttons back on.
+                If (nResponse <> 0) Then
+                    x9qobj.GetMessage(nResponse, strResult)
+                    T_QualifierStatus.Text = strResult
+                    MessageBox.Show("The Correct Subset operation experienced the following AX9Lib problem: " & strResult, "X9.37 Correct Subset Failed", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    g_nActiveOperation = 0
+                    CorrectorGo.Enabled = True
+                    QualifierGo.Enabled = True
+                    CorrectorGoAll.Enabled = True
+                    CorrectorGoBadChar.Enabled = True
+                    Exit Sub
+                End If
                 Dim ncFileInfo As FileInfo
                 ncFileInfo = My.Computer.FileSystem.GetFileInfo(strNotCorrectableList)
                 ' A list of 3 bytes or fewer is treated as holding no items, so correction goes
@@ -439,6 +452,8 @@ Partial Public Class MainForm
                 strResultFile = strSumDir & "\" & Path.GetFileName(T_Filename.Text) & ".sum"
                 Try
                     ' Fixed file number 1: no other file may hold that number while this runs.
+                    ' Binary mode does not truncate, so an older, longer summary is deleted first.
+                    If File.Exists(strResultFile) Then File.Delete(strResultFile)
                     FileOpen(1, strResultFile, OpenMode.Binary)
                     FilePut(1, strOpFilename)
                     FileClose(1)

@@ -234,8 +234,9 @@ Partial Public Class MainForm
                 'create the not correctable list
                 nVBReturnValue = x9qobj.CreateNotCorrectableList(strMethodSourceFile)
                 fi = My.Computer.FileSystem.GetFileInfo(strMethodPickFilename)
-                ' A list of 3 bytes or fewer counts as having no entries, so nothing is removed.
-                If (fi.Length > 3) Then
+                ' A list the library failed to make, or one of 3 bytes or fewer, counts as having no
+                ' entries, so nothing is removed.
+                If (nVBReturnValue = 0) AndAlso (fi.Length > 3) Then
                     nFileCorrectableResult = 1
                 End If
             End If
@@ -477,7 +478,9 @@ Partial Public Class MainForm
                     Path.GetFileName(T_Filename.Text) + ".sum"
                 Try
                     ' File number 1 is fixed. Any failure to open or write is only reported and
-                    ' does not stop the run.
+                    ' does not stop the run. Binary mode does not truncate, so an older, longer
+                    ' summary is deleted first.
+                    If File.Exists(strMethodResultsFilename) Then File.Delete(strMethodResultsFilename)
                     FileOpen(1, strMethodResultsFilename, OpenMode.Binary)
                     FilePut(1, strSummary)
                     FileClose(1)

@@ -313,6 +313,16 @@ Public Class GuiOperationTests
     End Function
 
     ''' <summary>
+    ''' The summary file of day1.x9 as a longer report (the test's, or an earlier run's) left it.
+    ''' </summary>
+    Private Function StaleSummary() As String
+        Dim strSummary As String = Path.Combine(m_strHome, "results", "day1.x9.sum")
+        Directory.CreateDirectory(Path.GetDirectoryName(strSummary))
+        File.WriteAllText(strSummary, New String("~"c, 20000))
+        Return strSummary
+    End Function
+
+    ''' <summary>
     ''' Started with "s" (the expanded GUI), Correct Subset offers to leave out the item the
     ''' correction can't mend: the destination holds the others, balanced, and out_del.x9 that one.
     ''' </summary>
@@ -323,10 +333,17 @@ Public Class GuiOperationTests
         m_aProgramArgs = {"s"}
         Dim strDestination As String = StartCorrection(strSource)
 
+        ' With the test's pick list gone (the working folder cleaned), the list of the items the
+        ' correction can't mend fails: the run stops and a new test and run go ahead.
         Press("QualifierGo", "X9.37 Qualifier Report - Non-Conforming Count = 1")
+        File.Delete(Path.Combine(m_strWork, "day1.x9.lst"))
+        Press("CorrectorGo", "X9.37 Correct Subset Failed")
+        Press("QualifierGo", "X9.37 Qualifier Report - Non-Conforming Count = 1")
+        Dim strSummary As String = StaleSummary()
         Press("CorrectorGo", "X9.37 Correct Subset|OK", "X9.37 Correct Subset", "X9.37 Correct Subset Report")
         Assert.Equal("Conversion was successful.", Status())
         AssertBalanced(strDestination, 4000)
+        Assert.DoesNotContain("~", File.ReadAllText(strSummary))
         Assert.Equal(2000, ReadRecords(Path.Combine(m_strHome, "out_del.x9")).Where(Function(r) r.StartsWith("25")).Sum(Function(r) Long.Parse(r.Substring(47, 10))))
     End Sub
 
@@ -337,9 +354,11 @@ Public Class GuiOperationTests
         Dim strDestination As String = StartCorrection(strSource)
 
         Press("QualifierGo", "X9.37 Qualifier Report - Non-Conforming Count = 1")
+        Dim strSummary As String = StaleSummary()
         Press("CorrectorGoAll", "X9.37 Correct All", "X9.37 Correct All Report")
         Assert.Equal("Conversion was successful.", Status())
         AssertBalanced(strDestination, 3000)
+        Assert.DoesNotContain("~", File.ReadAllText(strSummary))
     End Sub
 
     <Fact>
