@@ -105,8 +105,8 @@ Partial Public Class MainForm
 
             strResult = Path.GetExtension(T_Filename.Text)
 
-            ' Only the exact spellings .TIF and .tif are rejected here.
-            If (strResult = ".TIF") Or (strResult = ".tif") Then
+            ' .tif and .tiff are rejected here, in any case.
+            If (strResult.ToUpper = ".TIF") Or (strResult.ToUpper = ".TIFF") Then
                 MessageBox.Show("Correct Subset cannot be run on TIFF source files.", "X9.37 Correct Subset")
                 Exit Sub
             End If
@@ -401,7 +401,7 @@ Partial Public Class MainForm
                     If (nRetcode = 151) Then
                         strResult = "May not conform to Annex F and/or X9.100-181."
                     End If
-                    strResultExt = "Completed successfully."
+                    strResultExt = "Completed successfully. " & strResult
                     MessageBox.Show(strResultExt, "X9.37 Correct Subset")
                     If (nCorrectAddendum > 0) Then
                         MessageBox.Show(strOpFilename, "X9.37 Correct Subset Report")

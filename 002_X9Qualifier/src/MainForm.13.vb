@@ -135,9 +135,8 @@ Partial Public Class MainForm
             End If
             'TIFF source files cannot be corrected here.
             strMessage = Path.GetExtension(T_Filename.Text)
-            ' Only the exact extensions ".TIF" and ".tif" are rejected here. A mixed-case form
-            ' such as ".Tif" passes on.
-            If (strMessage = ".TIF" Or strMessage = ".tif") Then
+            ' The extensions ".tif" and ".tiff" are rejected here, in any case.
+            If (strMessage.ToUpper = ".TIF" Or strMessage.ToUpper = ".TIFF") Then
                 System.Windows.Forms.MessageBox.Show("Correct All cannot be run on TIFF source files.", "X9.37 Correct All")
                 Exit Sub
             End If
@@ -184,6 +183,7 @@ Partial Public Class MainForm
                         strErrorMessage = System.String.Format("The results directory specified does not exist. " + _
                             "Reenter a new value in the Files Setup tab and try again.")
                         System.Windows.Forms.MessageBox.Show(strErrorMessage, "X9.37 Correct All", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                        Exit Sub
                     End Try
                 End If
             End If
@@ -428,7 +428,7 @@ Partial Public Class MainForm
                     If (nX9Result = 151) Then
                         strMessage = "May not conform to Annex F and/or X9.100-181."
                     End If
-                    strWorkDir = "Completed successfully."
+                    strWorkDir = "Completed successfully. " + strMessage
                     MessageBox.Show(strWorkDir, "X9.37 Correct All")
                     If (nResultCount > 0) Then
                         MessageBox.Show(strSummary, "X9.37 Correct All Report")

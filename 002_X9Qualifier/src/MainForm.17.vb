@@ -74,9 +74,8 @@ Partial Public Class MainForm
         End If
 
         strExtension = System.IO.Path.GetExtension(T_SourceConvertToUCD.Text)
-        ' Only the exact spellings ".TIF" and ".tif" are refused. Other casings and ".tiff" pass
-        ' this check.
-        If (strExtension = ".TIF") Or (strExtension = ".tif") Then
+        ' ".tif" and ".tiff" are refused, in any case.
+        If (strExtension.ToUpper = ".TIF") Or (strExtension.ToUpper = ".TIFF") Then
             MessageBox.Show("Convert to UCD cannot be run on TIFF source files.", "Convert to UCD")
             Return
         End If
@@ -214,7 +213,7 @@ Partial Public Class MainForm
             If (nResult = 151) Then
                 strMess = "May not conform to Annex F and/or X9.100-181."
             End If
-            strLastDigitMess = "Completed successfully."
+            strLastDigitMess = "Completed successfully. " & strMess
             MessageBox.Show(strLastDigitMess, "Convert To UCD")
             If (nSummaryCount > 0) Then
                 MessageBox.Show(strSummary, "Convert to UCD Report")
@@ -325,11 +324,11 @@ Partial Public Class MainForm
         Try
             strDir = System.IO.Path.GetDirectoryName(T_DestinationConvertToUCD.Text)
             g_sfdSelectCorrectorDialog.InitialDirectory = strDir
+            strDir = System.IO.Path.GetFileName(T_DestinationConvertToUCD.Text)
+            g_sfdSelectCorrectorDialog.FileName = strDir
         Catch
             strDir = ""
         End Try
-        strDir = System.IO.Path.GetFileName(T_DestinationConvertToUCD.Text)
-        g_sfdSelectCorrectorDialog.FileName = strDir
 
         If g_sfdSelectCorrectorDialog.ShowDialog() = DialogResult.OK Then
             T_DestinationConvertToUCD.Text = g_sfdSelectCorrectorDialog.FileName

@@ -175,8 +175,8 @@ Partial Public Class MainForm
             End If
             ' Check that the source file isn't an unsupported format (such as TIFF)
             strFileExtension = Path.GetExtension(Me.T_Filename.Text)
-            ' TIFF sources are rejected by extension, matching only .TIF and .tif.
-            If ((strFileExtension = ".TIF") Or (strFileExtension = ".tif")) Then
+            ' TIFF sources are rejected by extension, .tif or .tiff in any case.
+            If ((strFileExtension.ToUpper = ".TIF") Or (strFileExtension.ToUpper = ".TIFF")) Then
                 Windows.Forms.MessageBox.Show("Correct Bad Characters cannot be run on TIFF source files.", "X9.37 Correct Bad Characters")
                 Exit Sub
             End If
@@ -355,7 +355,7 @@ Partial Public Class MainForm
                 If (nx9CorrectCode = 151) Then
                     straResultMessage = "May not conform to Annex F and/or X9.100-181."
                 End If
-                strMsg = "Completed successfully."
+                strMsg = "Completed successfully. " & straResultMessage
                 MessageBox.Show(strMsg, "X9.37 Correct All")
                 If (nLenBadCharReport > 0) Then
                     MessageBox.Show(strBadCharReport, "X9.37 Correct Bad Characters")
