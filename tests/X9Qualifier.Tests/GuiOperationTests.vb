@@ -238,6 +238,11 @@ Public Class GuiOperationTests
         Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
         Assert.False(File.Exists(strDestination))
         SetLicence(1, 2)
+        ' A destination folder alone takes the source's file name: the source's own folder is refused.
+        SetText("T_TIFFCorrectorDest", m_strHome & Path.DirectorySeparatorChar)
+        Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Assert.Equal(1, TiffTag(File.ReadAllBytes(strSource), 259))
+        SetText("T_TIFFCorrectorDest", strDestination)
         For Each bRepair As Boolean In {False, True}
             Check(bRepair, "B_TIFFCorrectRepairImages")
             Press("TIFFCorrectFiles", If(bRepair, "TIFF/JPEG Repair Files", "TIFF/JPEG Correct Files"))
@@ -266,6 +271,25 @@ Public Class GuiOperationTests
         Assert.Equal(strDestination, ChooseFile("DestTIFFCorrectPath", "Browse For Folder", "OK", Nothing, "T_TIFFCorrectorDest"))
         SetLicence(1, 2)
 
+        ' "check1.*" takes every file of the folder too, so that folder is refused as the
+        ' destination, named as a folder or by a file in it.
+        SetText("T_TIFFCorrectorSource", Path.Combine(strSource, "check1.*"))
+        For Each strTo As String In {strSource, Path.Combine(strSource, "checks.tif")}
+            SetText("T_TIFFCorrectorDest", strTo)
+            Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Next
+        Assert.True(Directory.GetFiles(strSource).All(Function(f) TiffTag(File.ReadAllBytes(f), 259) = 1))
+
+        ' A file that is no image fails, the first of the folder's list: the run reports it.
+        SetText("T_TIFFCorrectorSource", strSource & "\*.*")
+        SetText("T_TIFFCorrectorDest", strDestination)
+        Dim strText As String = New DirectoryInfo(strSource).GetFiles()(0).FullName
+        File.WriteAllText(strText, "not an image")
+        Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Assert.StartsWith("Conversion failed with an error code of", Status())
+        File.WriteAllBytes(strText, Tiff(1400, 600, 1))
+        Array.ForEach(Directory.GetFiles(strDestination), AddressOf File.Delete)
+
         ' As the run shows "Correcting files ...", a click of Cancel is queued: it comes in when
         ' the run lets its window work, after the first file.
         AddHandler Find("T_QualifierStatus").TextChanged,
@@ -289,6 +313,16 @@ Public Class GuiOperationTests
     End Function
 
     ''' <summary>
+    ''' The summary file of day1.x9 as a longer report (the test's, or an earlier run's) left it.
+    ''' </summary>
+    Private Function StaleSummary() As String
+        Dim strSummary As String = Path.Combine(m_strHome, "results", "day1.x9.sum")
+        Directory.CreateDirectory(Path.GetDirectoryName(strSummary))
+        File.WriteAllText(strSummary, New String("~"c, 20000))
+        Return strSummary
+    End Function
+
+    ''' <summary>
     ''' Started with "s" (the expanded GUI), Correct Subset offers to leave out the item the
     ''' correction can't mend: the destination holds the others, balanced, and out_del.x9 that one.
     ''' </summary>
@@ -299,10 +333,17 @@ Public Class GuiOperationTests
         m_aProgramArgs = {"s"}
         Dim strDestination As String = StartCorrection(strSource)
 
+        ' With the test's pick list gone (the working folder cleaned), the list of the items the
+        ' correction can't mend fails: the run stops and a new test and run go ahead.
         Press("QualifierGo", "X9.37 Qualifier Report - Non-Conforming Count = 1")
+        File.Delete(Path.Combine(m_strWork, "day1.x9.lst"))
+        Press("CorrectorGo", "X9.37 Correct Subset Failed")
+        Press("QualifierGo", "X9.37 Qualifier Report - Non-Conforming Count = 1")
+        Dim strSummary As String = StaleSummary()
         Press("CorrectorGo", "X9.37 Correct Subset|OK", "X9.37 Correct Subset", "X9.37 Correct Subset Report")
         Assert.Equal("Conversion was successful.", Status())
         AssertBalanced(strDestination, 4000)
+        Assert.DoesNotContain("~", File.ReadAllText(strSummary))
         Assert.Equal(2000, ReadRecords(Path.Combine(m_strHome, "out_del.x9")).Where(Function(r) r.StartsWith("25")).Sum(Function(r) Long.Parse(r.Substring(47, 10))))
     End Sub
 
@@ -313,9 +354,11 @@ Public Class GuiOperationTests
         Dim strDestination As String = StartCorrection(strSource)
 
         Press("QualifierGo", "X9.37 Qualifier Report - Non-Conforming Count = 1")
+        Dim strSummary As String = StaleSummary()
         Press("CorrectorGoAll", "X9.37 Correct All", "X9.37 Correct All Report")
         Assert.Equal("Conversion was successful.", Status())
         AssertBalanced(strDestination, 3000)
+        Assert.DoesNotContain("~", File.ReadAllText(strSummary))
     End Sub
 
     <Fact>
