@@ -318,7 +318,21 @@ Partial Public Class MainForm
                 ' the user's file is never modified.
                 My.Computer.FileSystem.CopyFile(T_Filename.Text, strSourceFilcNoCorrect)
                 x9qobj.WorkingDirectory = strOriginalFileDir
-                x9qobj.ListDelete(strSourceFilcNoCorrect, strMethodPickFilename)
+                nX9Result = x9qobj.ListDelete(strSourceFilcNoCorrect, strMethodPickFilename)
+                ' Without the filtered file there is nothing to correct: the run stops with the
+                ' library's message and turns the buttons back on.
+                If (nX9Result <> 0) Then
+                    x9qobj.GetMessage(nX9Result, strMessage)
+                    Me.Cursor = Cursors.Default
+                    T_QualifierStatus.Text = strMessage
+                    MessageBox.Show("The Correct All operation experienced the following AX9Lib problem: " + strMessage, "X9.37 Correct All Failed", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                    g_nActiveOperation = 0
+                    CorrectorGo.Enabled = True
+                    CorrectorGoAll.Enabled = True
+                    QualifierGo.Enabled = True
+                    CorrectorGoBadChar.Enabled = True
+                    Exit Sub
+                End If
                 ' The filtered result is read from the working directory and copied into WorkDir.
                 ' That copy becomes the source passed to the corrector.
                 strLookaheadFilename = strOriginalFileDir + "\" + strMethodOriginalFilnam + "_COPY.937"
