@@ -413,6 +413,14 @@ Partial Public Class MainForm
 
     End Sub
 
+    ''' <summary>
+    ''' The window is not closed while an operation runs. By the time Dispose runs the window is
+    ''' already closed, so the close is refused here, with the message naming the operation.
+    ''' </summary>
+    Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
+        e.Cancel = (CheckForActivity("X9 Qualifier Exit") <> 0)
+    End Sub
+
     'Dispose is overridden to avoid exit if it is not safe.
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Dim nReturnCode As Int32 = 0

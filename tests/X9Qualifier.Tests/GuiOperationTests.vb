@@ -266,16 +266,21 @@ Public Class GuiOperationTests
         Assert.Equal(strDestination, ChooseFile("DestTIFFCorrectPath", "Browse For Folder", "OK", Nothing, "T_TIFFCorrectorDest"))
         SetLicence(1, 2)
 
-        ' As the run shows "Correcting files ...", a click of Cancel is queued: it comes in when
-        ' the run lets its window work, after the first file.
+        ' As the run shows "Correcting files ...", a close of the main window and a click of Cancel
+        ' are queued: they come in when the run lets its window work, after the first file. The
+        ' window stays while the run goes on.
         AddHandler Find("T_QualifierStatus").TextChanged,
             Sub(oStatus, e)
                 If CType(oStatus, Control).Text = "Correcting files ..." Then m_oForm.BeginInvoke(New MethodInvoker(
-                    Sub() CType(Application.OpenForms.OfType(Of X9Qualifier.CorrectProgress)().Single().Controls.Find("CorrectTIFFCancelButton", True)(0), Button).PerformClick()))
+                    Sub()
+                        m_oForm.Close()
+                        CType(Application.OpenForms.OfType(Of X9Qualifier.CorrectProgress)().Single().Controls.Find("CorrectTIFFCancelButton", True)(0), Button).PerformClick()
+                    End Sub))
             End Sub
-        Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Press("TIFFCorrectFiles", "X9 Qualifier Exit", "TIFF/JPEG Correct Files")
         Assert.Equal("Conversion was terminated.", Status())
         Assert.Single(Directory.GetFiles(strDestination))
+        Assert.True(m_oThread.IsAlive AndAlso OnForm(Function() m_oForm.Visible))
     End Sub
 
     ''' <summary>
