@@ -312,6 +312,7 @@ Partial Public Class MainForm
             ADlg.LMText.Text = strOut
             ADlg.ShowDialog()
         End If
+        ADlg.Dispose()
 
         ' now check to see if the amp library is present but if not qualifier license enable MICR analysis
         ' look to see if amplib license is present for correcting mismatch
