@@ -43,9 +43,11 @@ Partial Public Class MainForm
             Catch exc As Exception
                 MsgBox("X9Viewer install directory registry key access failed.")
             End Try
-            ' The command value holds a quoted program path, so element 1 is the text between the
-            ' first two quotes. For "C:\V\x9viewer.exe" "%1" it yields C:\V\x9viewer.exe.
+            Hive.Close()
+            ' A quoted program path is the text between the first two quotes: "C:\V\x9viewer.exe"
+            ' "%1" yields C:\V\x9viewer.exe. An unquoted command names it in its first word.
             g_SplitArray = Split(varValueData, Chr(34))
+            If g_SplitArray.Length < 2 Then g_SplitArray = {"", Split(Trim(varValueData), " ")(0)}
             VBG.g_strX9Viewer = g_SplitArray(1)
         End If
 

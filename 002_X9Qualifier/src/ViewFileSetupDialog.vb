@@ -56,9 +56,12 @@ Public Class ViewFileSetupDialog
             Catch ex As Exception
                 MsgBox("X9Viewer install directory registry key access failed.")
             End Try
+            mykey.Close()
             ' The command is split on double quotes, so index 1 is the first quoted part. For
-            ' example, "C:\V\v.exe" "%1" gives C:\V\v.exe.
+            ' example, "C:\V\v.exe" "%1" gives C:\V\v.exe. An unquoted command names the program
+            ' in its first word.
             arrSplit = Split(strtemp, ChrW(34))
+            If arrSplit.Length < 2 Then arrSplit = {"", Split(Trim(strtemp), " ")(0)}
             Me.T_X9Viewer.Text = arrSplit(1)
         End If
         Me.T_XMLViewer.Text = "c:\program files\Internet Explorer\iexplore.exe"

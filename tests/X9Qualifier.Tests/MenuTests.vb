@@ -490,6 +490,20 @@ Public Class SetupMenuTests
         Click("MenuSetupViewerApplications")
         Assert.Equal("/bin/true", Globals().g_strX9Viewer)
         Assert.Equal("/bin/cat", Globals().g_strTextViewer)
+
+        ' Restore Defaults takes the viewer from the registered open command, which may be unquoted.
+        Using oKey As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.ClassesRoot.CreateSubKey("X9.37 Image Files\shell\open\command")
+            oKey.SetValue("", "/opt/x9viewer/x9viewer %1")
+        End Using
+        OnDialog = Function(oDialog)
+                       CType(Named(oDialog, "B_ViewerRestoreDefaults"), Button).PerformClick()
+                       CType(Named(oDialog, "OK_Button"), Button).PerformClick()
+                       OnDialog = Nothing
+                       Return False
+                   End Function
+        Click("MenuSetupViewerApplications")
+        Assert.Equal("/opt/x9viewer/x9viewer", Globals().g_strX9Viewer)
+        Assert.Equal("notepad.exe", Globals().g_strTextViewer)
     End Sub
 
     <Fact>
