@@ -157,9 +157,11 @@ Partial Public Class MainForm
         ' build the string    
         szFinal = szCurrentItem + szTotalItems + szPercent
 
-        ' log the string to the gui
-        Me.T_QualifierStatus.Text = szFinal
-        Me.T_QualifierStatus.Refresh()
+        ' log the string to the gui, on the form's own thread: this one may not touch its controls
+        Me.BeginInvoke(New MethodInvoker(Sub()
+                                             Me.T_QualifierStatus.Text = szFinal
+                                             Me.T_QualifierStatus.Refresh()
+                                         End Sub))
 
         ' end this thread
         Thread.CurrentThread.Abort()

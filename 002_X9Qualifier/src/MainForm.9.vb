@@ -532,6 +532,13 @@ Partial Public Class MainForm
 		Else
 			CLM.cl_B_OpPrivateTags = False
 		End If
+		CLM.cl_B_OpMissingImage = (FIO.s_OpMissingImage = "Yes")
+		CLM.cl_B_OpNotTIFF = (FIO.s_OpNotTIFF = "Yes")
+		CLM.cl_B_OpWrongDataType = (FIO.s_OpWrongDataType = "Yes")
+		CLM.cl_B_OpDataMismatch = (FIO.s_OpDataMismatch = "Yes")
+		CLM.cl_B_OpOrientation = (FIO.s_OpOrientation = "Yes")
+		CLM.cl_B_OpMultipleStrips = (FIO.s_OpMultipleStrips = "Yes")
+		CLM.cl_B_OpX937Format = (FIO.s_OpX937Format = "Yes")
 		If FIO.s_OpPrintReady = "Yes" Then
 			CLM.cl_B_OpPrintReady = True
 		Else

@@ -392,6 +392,43 @@ Public Class GuiOperationTests
     End Sub
 
     ''' <summary>
+    ''' The progress display thread shows the count in the status box through the form's own
+    ''' thread: as under a debugger on Windows, a control touched from another thread throws.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgressDisplayThreadShowsTheCount()
+        Start()
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            OnForm(Function()
+                       m_oForm.StartDisplayThread(8, 3)
+                       Return True
+                   End Function)
+            Dim dtEnd As DateTime = DateTime.Now.AddSeconds(10)
+            While Status() = "" AndAlso DateTime.Now < dtEnd
+                Thread.Sleep(100)
+            End While
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
+        Assert.Equal("Processing item 3 of 8 - 37.5% complete ", Status())
+    End Sub
+
+    ''' <summary>
+    ''' Loading the settings into the command-line module copies every Test Selection setting.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsLoadIntoTheCommandLineModule()
+        Dim aOptions() As String = {"MissingImage", "NotTIFF", "WrongDataType", "DataMismatch", "Orientation", "MultipleStrips", "X937Format"}
+        Start(aOptions.Select(Function(strOption) "Op" & strOption & "=Yes").ToArray())
+        OnForm(Function() m_oForm.F_LoadSettingsToCLM())
+        Dim oCLM As Object = GetType(X9Qualifier.MainForm).GetField("CLM", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_oForm)
+        For Each strOption As String In aOptions
+            Assert.True(CBool(oCLM.GetType().GetField("cl_B_Op" & strOption).GetValue(oCLM)), strOption)
+        Next
+    End Sub
+
+    ''' <summary>
     ''' The records of an X9.37 file, in either byte order, as text: EBCDIC digits, spaces and
     ''' asterisks turned to ASCII (other EBCDIC characters read as "?").
     ''' </summary>
