@@ -227,9 +227,8 @@ Partial Public Class MainForm
             End If
         End If
 
+        ' The program is started with no options.
         cmd = m_strLicenseManager + "\licmgr.exe"
-        ' The trailing space leaves the command with no options.
-        cmd = cmd + " "
 
         ' log the options first
         stringToDisplay = "Now calling the License Manager using the following options" + vbCrLf
@@ -237,9 +236,10 @@ Partial Public Class MainForm
         x9qobj.LogMessage(cmd)
 
         Try
-            ' Shell does not wait here. The restart notice appears as soon as the process starts,
-            ' while the License Manager may still be open.
-            lret = Shell(cmd, 1)
+            ' The program path is passed apart from any arguments, so its spaces are not split.
+            ' This does not wait: the restart notice appears as soon as the process starts, while
+            ' the License Manager may still be open.
+            lret = Process.Start(New ProcessStartInfo(cmd) With {.UseShellExecute = False}).Id
             stringToDisplay = "If a feature license was added with the License Manager," & _
             " please restart X9 Qualifier for full product usage."
             MessageBox.Show(stringToDisplay, "Activate License", _
