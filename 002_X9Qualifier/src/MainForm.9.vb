@@ -346,19 +346,18 @@ Partial Public Class MainForm
         ' x9qobj is therefore whatever is now displayed.
         Try
             ' Convert.ToInt32 accepts surrounding spaces and a sign, so " 8 " gives 8 and "-3"
-            ' gives -3. Empty text or a decimal such as "6.5" throws FormatException, and the
-            ' threshold falls back to 6. Only FormatException is caught: a number outside the
-            ' Int32 range raises OverflowException out of this method.
+            ' gives -3. Empty text or a decimal such as "6.5" throws FormatException, a number
+            ' outside the Int32 range OverflowException, and the threshold falls back to 6.
             x9qobj.RepairThreshold = Convert.ToInt32(Me.T_RepairThresh.Text)
-        Catch FormatEx As System.FormatException
+        Catch FormatEx As System.Exception When TypeOf FormatEx Is System.FormatException OrElse TypeOf FormatEx Is System.OverflowException
             ' handle the bad format exception by providing a default value
             x9qobj.RepairThreshold = 6
         End Try
         Try
-            ' This follows the same rule as the threshold. "abc", "" or "1.5e5" give the default
-            ' of 140000, while a value too large for Int32 raises OverflowException to the caller.
+            ' This follows the same rule as the threshold. "abc", "", "1.5e5" or a value too large
+            ' for Int32 give the default of 140000.
             x9qobj.MaxImageSize = Convert.ToInt32(Me.T_MaxImageSize.Text)
-        Catch FormatEx As System.FormatException
+        Catch FormatEx As System.Exception When TypeOf FormatEx Is System.FormatException OrElse TypeOf FormatEx Is System.OverflowException
             ' handle the bad format exception by providing a default value
             x9qobj.MaxImageSize = 140000
         End Try
@@ -374,7 +373,7 @@ Partial Public Class MainForm
         x9qobj.AuxillaryFile = ""
 
         ' This method returns True in every case, so a caller cannot detect failure from the
-        ' result. Errors other than the caught FormatExceptions arrive only as exceptions.
+        ' result. Errors other than the caught number parse errors arrive only as exceptions.
         Return True
     End Function
 
@@ -609,8 +608,8 @@ Partial Public Class MainForm
             ' Each keystroke pushes a value straight to x9qobj. Erasing the box sets the threshold
             ' to 6 at once, and typing "12" sends 1 and then 12.
             nValue = Convert.ToInt32(bstring)
-        Catch FormatEx As System.FormatException
-            ' handle the bad format exception by providing a default value
+        Catch FormatEx As System.Exception When TypeOf FormatEx Is System.FormatException OrElse TypeOf FormatEx Is System.OverflowException
+            ' handle the bad format or too large number by providing a default value
             nValue = 6
         End Try
         ' Any parsed integer is accepted here, including zero or negative values.
@@ -626,8 +625,8 @@ Partial Public Class MainForm
             ' digit by digit sends 1, 15, 150, 1500, 15000 and then 150000. Clearing the box first
             ' sends the default of 140000.
             nValue = Convert.ToInt32(bstring)
-        Catch FormatEx As System.FormatException
-            ' handle the bad format exception by providing a default value
+        Catch FormatEx As System.Exception When TypeOf FormatEx Is System.FormatException OrElse TypeOf FormatEx Is System.OverflowException
+            ' handle the bad format or too large number by providing a default value
             nValue = 140000
         End Try
         ' The parsed or default value is assigned unconditionally, even when it is zero or
