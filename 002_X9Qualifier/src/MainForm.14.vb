@@ -5,7 +5,8 @@ Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 
     Private Sub MenuViewDest_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewDest.Click
-        Dim strFile As String
+        ' Empty unless the selected tab names a destination below.
+        Dim strFile As String = ""
         Dim jCount As Integer
         Dim strExt As String
         Dim shellViewdest As String
@@ -183,7 +184,8 @@ Partial Public Class MainForm
             End If
         End If
 
-        If VBG.g_ax9workingDir.Length = 0 Then
+        ' With no source file there is no copy to name; the message below says so.
+        If VBG.g_ax9workingDir.Length = 0 And T_Filename.Text.Length > 0 Then
             ' For example, source D:\In\day1.nsf with no working folder gives
             ' D:\In\Images\day1.nsf.937. The full file name, extension included, gets ".937"
             ' appended.
