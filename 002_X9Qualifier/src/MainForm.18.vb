@@ -41,6 +41,7 @@ Partial Public Class MainForm
         Dim strImgSemFile As String = ""
 
         Dim x9SourceCmd As ProcessStartInfo = New ProcessStartInfo("x9Cmd.exe")
+        Dim oAnalyzer As Process = Nothing
 
         ' A positive result means another operation is in progress, and this one is abandoned.
         nResult = CheckForActivity("Analyze Source")
@@ -226,7 +227,7 @@ Partial Public Class MainForm
                     If nChecks = 0 Then
                         nResult = x9qobj.UpdateProgressDialog(Me.Handle, CInt(nDLLHandle), 100, nChecks, 1, 1, "")
                         Try
-                            Process.Start(x9SourceCmd)
+                            oAnalyzer = Process.Start(x9SourceCmd)
                         Catch excpt As System.Exception
                             ' If the process cannot be started, the loop exits after this pass
                             ' without waiting.
@@ -264,6 +265,12 @@ Partial Public Class MainForm
                 End While
                 ' This is reached on every exit from the loop, including a failed start.
                 x9qobj.StopProgressDialog()
+                ' A cancelled or timed-out analyzer is ended (unless it has ended by itself), so it
+                ' writes no log or semaphore that a later run would read.
+                Try
+                    If nConverted = 2 Or nConverted = 3 Then oAnalyzer?.Kill()
+                Catch
+                End Try
             End If
 
 
@@ -349,6 +356,7 @@ Partial Public Class MainForm
         Dim strImgSemFile As String = ""
 
         Dim x9DestCmd As ProcessStartInfo = New ProcessStartInfo("x9Cmd.exe")
+        Dim oAnalyzer As Process = Nothing
 
         nResult = CheckForActivity("Analyze Destination")
         If nResult > 0 Then
@@ -497,7 +505,7 @@ Partial Public Class MainForm
                     If nChecks = 0 Then
                         nResult = x9qobj.UpdateProgressDialog(Me.Handle, CInt(nDLLHandle), 100, nChecks, 1, 1, "")
                         Try
-                            Process.Start(x9DestCmd)
+                            oAnalyzer = Process.Start(x9DestCmd)
                         Catch excpt As System.Exception
                             nConverted = 4
                         End Try
@@ -522,6 +530,11 @@ Partial Public Class MainForm
                     End If
                 End While
                 x9qobj.StopProgressDialog()
+                ' As in the source analysis, a cancelled or timed-out analyzer is ended.
+                Try
+                    If nConverted = 2 Or nConverted = 3 Then oAnalyzer?.Kill()
+                Catch
+                End Try
             End If
 
             g_nActiveOperation = 0
