@@ -43,9 +43,11 @@ Partial Public Class MainForm
             Catch exc As Exception
                 MsgBox("X9Viewer install directory registry key access failed.")
             End Try
-            ' The command value holds a quoted program path, so element 1 is the text between the
-            ' first two quotes. For "C:\V\x9viewer.exe" "%1" it yields C:\V\x9viewer.exe.
+            Hive.Close()
+            ' A quoted program path is the text between the first two quotes: "C:\V\x9viewer.exe"
+            ' "%1" yields C:\V\x9viewer.exe. An unquoted command names it in its first word.
             g_SplitArray = Split(varValueData, Chr(34))
+            If g_SplitArray.Length < 2 Then g_SplitArray = {"", Split(Trim(varValueData), " ")(0)}
             VBG.g_strX9Viewer = g_SplitArray(1)
         End If
 
@@ -155,9 +157,11 @@ Partial Public Class MainForm
         ' build the string    
         szFinal = szCurrentItem + szTotalItems + szPercent
 
-        ' log the string to the gui
-        Me.T_QualifierStatus.Text = szFinal
-        Me.T_QualifierStatus.Refresh()
+        ' log the string to the gui, on the form's own thread: this one may not touch its controls
+        Me.BeginInvoke(New MethodInvoker(Sub()
+                                             Me.T_QualifierStatus.Text = szFinal
+                                             Me.T_QualifierStatus.Refresh()
+                                         End Sub))
 
         ' end this thread
         Thread.CurrentThread.Abort()
@@ -223,9 +227,8 @@ Partial Public Class MainForm
             End If
         End If
 
+        ' The program is started with no options.
         cmd = m_strLicenseManager + "\licmgr.exe"
-        ' The trailing space leaves the command with no options.
-        cmd = cmd + " "
 
         ' log the options first
         stringToDisplay = "Now calling the License Manager using the following options" + vbCrLf
@@ -233,9 +236,10 @@ Partial Public Class MainForm
         x9qobj.LogMessage(cmd)
 
         Try
-            ' Shell does not wait here. The restart notice appears as soon as the process starts,
-            ' while the License Manager may still be open.
-            lret = Shell(cmd, 1)
+            ' The program path is passed apart from any arguments, so its spaces are not split.
+            ' This does not wait: the restart notice appears as soon as the process starts, while
+            ' the License Manager may still be open.
+            lret = Process.Start(New ProcessStartInfo(cmd) With {.UseShellExecute = False}).Id
             stringToDisplay = "If a feature license was added with the License Manager," & _
             " please restart X9 Qualifier for full product usage."
             MessageBox.Show(stringToDisplay, "Activate License", _

@@ -56,8 +56,8 @@ Partial Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Closing the form ends the program. Dispose saves the settings, or refuses while an
-    ''' operation is running.
+    ''' Closing the form ends the program and Dispose saves the settings; while an operation is
+    ''' running, FormClosing refuses the close.
     ''' </summary>
     Private Sub ExitApp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ExitApp.Click
         Me.Close()

@@ -312,6 +312,7 @@ Partial Public Class MainForm
             ADlg.LMText.Text = strOut
             ADlg.ShowDialog()
         End If
+        ADlg.Dispose()
 
         ' now check to see if the amp library is present but if not qualifier license enable MICR analysis
         ' look to see if amplib license is present for correcting mismatch
@@ -411,6 +412,14 @@ Partial Public Class MainForm
             End If
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' The window is not closed while an operation runs. By the time Dispose runs the window is
+    ''' already closed, so the close is refused here, with the message naming the operation.
+    ''' </summary>
+    Private Sub MainForm_FormClosing(ByVal sender As Object, ByVal e As FormClosingEventArgs) Handles MyBase.FormClosing
+        e.Cancel = (CheckForActivity("X9 Qualifier Exit") <> 0)
     End Sub
 
     'Dispose is overridden to avoid exit if it is not safe.

@@ -290,16 +290,21 @@ Public Class GuiOperationTests
         File.WriteAllBytes(strText, Tiff(1400, 600, 1))
         Array.ForEach(Directory.GetFiles(strDestination), AddressOf File.Delete)
 
-        ' As the run shows "Correcting files ...", a click of Cancel is queued: it comes in when
-        ' the run lets its window work, after the first file.
+        ' As the run shows "Correcting files ...", a close of the main window and a click of Cancel
+        ' are queued: they come in when the run lets its window work, after the first file. The
+        ' window stays while the run goes on.
         AddHandler Find("T_QualifierStatus").TextChanged,
             Sub(oStatus, e)
                 If CType(oStatus, Control).Text = "Correcting files ..." Then m_oForm.BeginInvoke(New MethodInvoker(
-                    Sub() CType(Application.OpenForms.OfType(Of X9Qualifier.CorrectProgress)().Single().Controls.Find("CorrectTIFFCancelButton", True)(0), Button).PerformClick()))
+                    Sub()
+                        m_oForm.Close()
+                        CType(Application.OpenForms.OfType(Of X9Qualifier.CorrectProgress)().Single().Controls.Find("CorrectTIFFCancelButton", True)(0), Button).PerformClick()
+                    End Sub))
             End Sub
-        Press("TIFFCorrectFiles", "TIFF/JPEG Correct Files")
+        Press("TIFFCorrectFiles", "X9 Qualifier Exit", "TIFF/JPEG Correct Files")
         Assert.Equal("Conversion was terminated.", Status())
         Assert.Single(Directory.GetFiles(strDestination))
+        Assert.True(m_oThread.IsAlive AndAlso OnForm(Function() m_oForm.Visible))
     End Sub
 
     ''' <summary>
@@ -427,6 +432,43 @@ Public Class GuiOperationTests
             Assert.True(DateTime.Now < dtStart.AddSeconds(20))
         Next
         Assert.Contains("Format analysis license not present.", File.ReadAllText(Path.Combine(m_strWork, "DebugLog.txt")))
+    End Sub
+
+    ''' <summary>
+    ''' The progress display thread shows the count in the status box through the form's own
+    ''' thread: as under a debugger on Windows, a control touched from another thread throws.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgressDisplayThreadShowsTheCount()
+        Start()
+        Control.CheckForIllegalCrossThreadCalls = True
+        Try
+            OnForm(Function()
+                       m_oForm.StartDisplayThread(8, 3)
+                       Return True
+                   End Function)
+            Dim dtEnd As DateTime = DateTime.Now.AddSeconds(10)
+            While Status() = "" AndAlso DateTime.Now < dtEnd
+                Thread.Sleep(100)
+            End While
+        Finally
+            Control.CheckForIllegalCrossThreadCalls = False
+        End Try
+        Assert.Equal("Processing item 3 of 8 - 37.5% complete ", Status())
+    End Sub
+
+    ''' <summary>
+    ''' Loading the settings into the command-line module copies every Test Selection setting.
+    ''' </summary>
+    <Fact>
+    Public Sub SettingsLoadIntoTheCommandLineModule()
+        Dim aOptions() As String = {"MissingImage", "NotTIFF", "WrongDataType", "DataMismatch", "Orientation", "MultipleStrips", "X937Format"}
+        Start(aOptions.Select(Function(strOption) "Op" & strOption & "=Yes").ToArray())
+        OnForm(Function() m_oForm.F_LoadSettingsToCLM())
+        Dim oCLM As Object = GetType(X9Qualifier.MainForm).GetField("CLM", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(m_oForm)
+        For Each strOption As String In aOptions
+            Assert.True(CBool(oCLM.GetType().GetField("cl_B_Op" & strOption).GetValue(oCLM)), strOption)
+        Next
     End Sub
 
     ''' <summary>
