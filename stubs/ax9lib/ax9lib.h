@@ -1,5 +1,5 @@
 /* ax9lib.h: stand-in for the native X9 engine (ax9lib64.dll), which can't be had.
- * The parameter blocks mirror the C# structs of 001_MelsaRia/src/X9Lib/Native/X9Structs.cs
+ * The parameter blocks mirror the C# structs of MelsaRia/X9Lib/Native/X9Structs.cs
  * (sequential, natural alignment; ByValTStr = fixed NUL-terminated char arrays of the sizes in
  * Global.cs; bool = 4-byte int; enum = int), and the prototypes are every entry point that
  * Native/Ax9Lib64.cs declares. */
