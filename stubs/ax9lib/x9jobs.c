@@ -1,4 +1,4 @@
-/* part1.c: entry points of the stand-in for the native X9 engine (see ax9lib.h) that the
+/* x9jobs.c: entry points of the stand-in for the native X9 engine (see ax9lib.h) that the
  * program's own jobs reach: work folder, trace, messages, licence (always refused), versions,
  * file header, the qualifier, bad characters, 937-to-937 conversion and correction, item lists.
  * What needs an image engine (decompression, darkness, spot noise, skew, corners, MICR reading,

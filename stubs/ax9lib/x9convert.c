@@ -1,4 +1,4 @@
-/* part2_convert.c: stand-in X9 engine conversions between X9.37 and other forms (see part2.h).
+/* x9convert.c: stand-in X9 engine conversions between X9.37 and other forms (see x9util.h).
  * NSF (blob, SIT, MIT), MAL and SOP are formats only the engine's maker defines; the stand-in
  * writes (and, for NSF and MAL, reads back) its own plain forms of them:
  *  - CSV: one line per record, its fields in layout order (field 1 the type) separated by
@@ -17,7 +17,7 @@
 #include <stdlib.h>
 #include <string.h>
 #include <time.h>
-#include "part2.h"
+#include "x9util.h"
 
 /* ---- CSV lines ---- */
 static void csv_put(FILE *fp, const char *s, long n, int first)

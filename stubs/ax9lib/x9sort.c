@@ -1,12 +1,12 @@
-/* part2_sort.c: stand-in X9 engine entries that sort and group items and find duplicates (see
- * part2.h). Sorts reorder the items of each cash letter, each item taking the next place in the
+/* x9sort.c: stand-in X9 engine entries that sort and group items and find duplicates (see
+ * x9util.h). Sorts reorder the items of each cash letter, each item taking the next place in the
  * cash letter's bundles (whose item counts stay), and recompute the controls. The file set
  * index becomes the output's File ID Modifier. Where an auxiliary file is given to a sort it
  * lists key values, one a line: items with a listed key come first, in the list's order. */
 #include <stdlib.h>
 #include <string.h>
 #include <limits.h>
-#include "part2.h"
+#include "x9util.h"
 
 enum { K_SEQ, K_PAYOR, K_BOFD, K_BOFDACCT, K_FIELD, K_MICR, K_DUPS, K_DUPSNOAMT };
 typedef struct { int item, rank; char k[5][48]; } Key;

@@ -1,5 +1,5 @@
-/* part2_returns.c: stand-in X9 engine entries that write return files, and turn returns back
- * into forward items (see part2.h). The chosen items keep their cash letters and bundles; the
+/* x9returns.c: stand-in X9 engine entries that write return files, and turn returns back
+ * into forward items (see x9util.h). The chosen items keep their cash letters and bundles; the
  * headers go back to the sender: destination = the source's origin (01) or ECE institution
  * (10, 20), origin/ECE institution = the creator routing, dates = the creator date (each when
  * given), collection type 03 (return) or 01 (forward). A return item is a 31 record made from the
@@ -8,7 +8,7 @@
  * the reverse. Sequence numbers run from arSequence when given, else stay. */
 #include <stdlib.h>
 #include <string.h>
-#include "part2.h"
+#include "x9util.h"
 
 enum { R_LIST, R_ITEM, R_ALL, R_FIND };
 

@@ -1,11 +1,11 @@
-/* part2_fields.c: stand-in X9 engine entries that read and write fields (see part2.h): one field
+/* x9fields.c: stand-in X9 engine entries that read and write fields (see x9util.h): one field
  * by (cash letter, bundle, item, record type, field, occurrence), every record of a type, an
  * in-memory index (TOC), a template file and the endorsement addendum. A field written is saved
  * to szDestFileName when set, else into the file itself. */
 #include <stdlib.h>
 #include <string.h>
 #include <time.h>
-#include "part2.h"
+#include "x9util.h"
 
 static int locate_field(const X9File *f, const X9Parameters *p, int *rec, int *pos, int *len, char *kind)
 {

@@ -1,8 +1,8 @@
-/* part2.h: helpers shared by the part 2 entry points of the stand-in for the native X9 engine
+/* x9util.h: helpers shared by the entry points of the stand-in for the native X9 engine
  * (see ax9lib.h): the library's public calls beyond the program's own jobs (facts, lists,
  * fields, split/merge, sorts, returns, other formats, MICR parsing). */
-#ifndef PART2_H
-#define PART2_H
+#ifndef X9UTIL_H
+#define X9UTIL_H
 
 #include "x9rec.h"
 
@@ -58,7 +58,7 @@ void p2_fileset(X9File *f, int index);
 /* Bundle sequence numbers (where numeric) renumbered 1.. within each cash letter. */
 void p2_renumber(X9File *f);
 
-/* CSV: one line per record, its fields comma separated (see part2_convert.c). */
+/* CSV: one line per record, its fields comma separated (see x9convert.c). */
 int p2_csv_write(const X9File *f, const char *path, int sit);
 X9File *p2_csv_read(const char *path, int *rc);
 

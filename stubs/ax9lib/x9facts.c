@@ -1,8 +1,8 @@
-/* part2_facts.c: stand-in X9 engine entries that tell facts about a file: counts, type,
- * balance, exchange and print readiness (see part2.h). */
+/* x9facts.c: stand-in X9 engine entries that tell facts about a file: counts, type,
+ * balance, exchange and print readiness (see x9util.h). */
 #include <stdlib.h>
 #include <string.h>
-#include "part2.h"
+#include "x9util.h"
 
 int ax9ItemsInFile(X9Parameters *param, const char *fileName, int *items, int *cashLetters, int *records, int64_t *amount)
 {
@@ -65,7 +65,7 @@ int ax9BalanceFileEx(const char *fileName, X9Parameters *param, X9Parameters2 *p
     return rc;
 }
 
-/* The part 1 qualifier with the thresholds of X9Lib.TestDebug and X9qLib's defaults, running
+/* The qualifier (x9jobs.c) with the thresholds of X9Lib.TestDebug and X9qLib's defaults, running
  * every test the stand-in does from records and TIFF tags. */
 int ax9ExchangeReady3(const char *inputFileName, X9Parameters *param, X9Parameters2 *param2)
 {
@@ -117,7 +117,7 @@ int ax9PrintReadyEx(const char *inputFileName, X9Parameters *param, X9Parameters
     return rc != X9_OK ? rc : bad ? X9_IMAGEMISSING : diffs ? X9_NOTBALANCED : X9_OK;
 }
 
-/* X9CorrectType has only its default, the correction the part 1 list is made for. */
+/* X9CorrectType has only its default, the correction the list of ax9NotCorrectablePickList is made for. */
 int ax9NotCorrectablePickListEx(const char *fileName, X9Parameters *param, int correctType)
 {
     (void)correctType;

@@ -1,9 +1,9 @@
-/* part2_split.c: stand-in X9 engine entries that split and merge files, cash letters and bundles
- * (see part2.h). Every file written has its own headers and recomputed controls; items are kept
+/* x9split.c: stand-in X9 engine entries that split and merge files, cash letters and bundles
+ * (see x9util.h). Every file written has its own headers and recomputed controls; items are kept
  * as they are (nonABAtoCredit changes nothing). */
 #include <stdlib.h>
 #include <string.h>
-#include "part2.h"
+#include "x9util.h"
 
 /* Cash letter c of f onto o: its bundles as they are, all its items in its first bundle (merge),
  * or its bundles cut so that none holds more than max items. */

@@ -1,8 +1,8 @@
-/* part2_util.c: helpers shared by the part 2 entry points of the stand-in X9 engine (part2.h). */
+/* x9util.c: helpers shared by the entry points of the stand-in X9 engine (see x9util.h). */
 #include <stdlib.h>
 #include <string.h>
 #include <ctype.h>
-#include "part2.h"
+#include "x9util.h"
 
 void p2_name(const char *explicit_, const X9Parameters *p, const char *src, const char *suffix, char *out, int size)
 {

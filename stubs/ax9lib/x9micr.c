@@ -1,9 +1,9 @@
-/* part2_micr.c: stand-in X9 engine entries that parse a MICR line and an on-us field (see
- * part2.h). The character translator names, in order, the source's characters for the digits
+/* x9micr.c: stand-in X9 engine entries that parse a MICR line and an on-us field (see
+ * x9util.h). The character translator names, in order, the source's characters for the digits
  * 0-9, the transit, amount, on-us and dash symbols, space and the reject character; any further
  * ones are ignored. On-us symbols come out as '/', as in the 25 record. */
 #include <string.h>
-#include "part2.h"
+#include "x9util.h"
 
 static void put(char *out, const char *s, int n)
 {

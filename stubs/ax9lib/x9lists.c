@@ -1,10 +1,10 @@
-/* part2_lists.c: stand-in X9 engine entries that copy, delete, select, insert and find items
- * (see part2.h). The item forms (…Item) take the item's address; the C# library hands them an
+/* x9lists.c: stand-in X9 engine entries that copy, delete, select, insert and find items
+ * (see x9util.h). The item forms (…Item) take the item's address; the C# library hands them an
  * empty szAuxFileName, into which the name of the file written is put. Copy and select write the
  * same thing, the chosen items with their headers and recomputed controls (select may write CSV). */
 #include <stdlib.h>
 #include <string.h>
-#include "part2.h"
+#include "x9util.h"
 
 /* Items kept: the addressed one (list NULL), or those of the pick list in szAuxFileName; del
  * turns the choice round. Writes X9.37 or (csv) CSV. */
