@@ -35,7 +35,7 @@ static int csv_split(char *line, char **fld, int max)
 {
     int n = 0;
     char *s = line, *w;
-    p2_trim(line);
+    x9_trim(line);
     while (n < max) {
         fld[n++] = w = s;
         if (*s == '"') {
@@ -79,7 +79,7 @@ static unsigned char *load_image(const char *name, const char *listPath, long *l
 static void put_image(FILE *fp, const unsigned char *img, long n, const char *path, int sit, int *count)
 {
     fputc(',', fp);
-    if (!sit || n <= 0) { p2_hex(fp, img, n); return; }
+    if (!sit || n <= 0) { x9_hex(fp, img, n); return; }
     char name[X9_MAXPATH * 3];
     x9_path(name, sizeof name, path);
     snprintf(name + strlen(name), sizeof name - strlen(name), "_%d.tif", ++*count);
@@ -93,10 +93,10 @@ static unsigned char *get_image(const char *s, const char *path, long *n)
     *n = 0;
     if (!*s) return calloc(1, 1);
     int hex = strspn(s, "0123456789ABCDEFabcdef") == strlen(s) && strlen(s) % 2 == 0;
-    return hex ? p2_unhex(s, n) : load_image(s, path, n);
+    return hex ? x9_unhex(s, n) : load_image(s, path, n);
 }
 
-int p2_csv_write(const X9File *f, const char *path, int sit)
+int x9_csv_write(const X9File *f, const char *path, int sit)
 {
     FILE *fp = x9_fopen(path, "w");
     int count = 0;
@@ -105,20 +105,20 @@ int p2_csv_write(const X9File *f, const char *path, int sit)
         const X9Rec *r = &f->rec[i];
         int pos, len, fl;
         char kind, v[X9_MAXDATA];
-        if (p2_field(r, 1, &pos, &len, &kind) != 0) {
+        if (x9_field(r, 1, &pos, &len, &kind) != 0) {
             fprintf(fp, "%02d", r->type);
             csv_put(fp, (const char *)r->d + 2, r->len - 2, 0);
         }
-        for (fl = 1; (r->type != 52 || fl <= 13) && p2_field(r, fl, &pos, &len, &kind) == 0; fl++) {
+        for (fl = 1; (r->type != 52 || fl <= 13) && x9_field(r, fl, &pos, &len, &kind) == 0; fl++) {
             x9_get(r, pos, len, v);
             csv_put(fp, v, -1, fl == 1);
         }
         unsigned char *img; long n;
-        if (r->type == 52 && p2_field(r, 15, &pos, &len, &kind) == 0 && x9_image(r, &img, &n) == 0) {
+        if (r->type == 52 && x9_field(r, 15, &pos, &len, &kind) == 0 && x9_image(r, &img, &n) == 0) {
             x9_get(r, pos, len, v);
             csv_put(fp, v, -1, 0);
             fputc(',', fp);
-            p2_hex(fp, r->d + pos - 1 + len + 5, img - 7 - (r->d + pos - 1 + len + 5));
+            x9_hex(fp, r->d + pos - 1 + len + 5, img - 7 - (r->d + pos - 1 + len + 5));
             put_image(fp, img, n, path, sit, &count);
         }
         fputc('\n', fp);
@@ -126,7 +126,7 @@ int p2_csv_write(const X9File *f, const char *path, int sit)
     return fclose(fp) == 0 ? X9_OK : X9_IOERROR;
 }
 
-X9File *p2_csv_read(const char *path, int *rc)
+X9File *x9_csv_read(const char *path, int *rc)
 {
     FILE *fp = x9_fopen(path, "r");
     *rc = X9_IOERROR;
@@ -142,18 +142,18 @@ X9File *p2_csv_read(const char *path, int *rc)
         int pos, len, fl;
         char kind;
         if (type == 52) { r->d = realloc(r->d, 117); memset(r->d + 80, ' ', 37); r->len = 117; }
-        if (p2_field(r, 1, &pos, &len, &kind) != 0) {
+        if (x9_field(r, 1, &pos, &len, &kind) != 0) {
             free(r->d);
             r->len = 2 + (n > 1 ? (long)strlen(fld[1]) : 0);
             r->d = malloc(r->len + 1);
             snprintf((char *)r->d, r->len + 1, "%02d%s", type, n > 1 ? fld[1] : "");
             continue;
         }
-        for (fl = 2; fl <= n && (type != 52 || fl <= 13) && p2_field(r, fl, &pos, &len, &kind) == 0; fl++)
+        for (fl = 2; fl <= n && (type != 52 || fl <= 13) && x9_field(r, fl, &pos, &len, &kind) == 0; fl++)
             x9_put(r, pos, len, fld[fl - 1]);
         if (type != 52) continue;
         long ns = 0, ni = 0, k = n > 13 ? (long)strlen(fld[13]) : 0;
-        unsigned char *sig = n > 14 ? p2_unhex(fld[14], &ns) : calloc(1, 1);
+        unsigned char *sig = n > 14 ? x9_unhex(fld[14], &ns) : calloc(1, 1);
         unsigned char *img = n > 15 ? get_image(fld[15], path, &ni) : calloc(1, 1);
         if (!sig || !img) { free(sig); free(img); x9_free(f); free(line); fclose(fp); return NULL; }
         unsigned char *d = malloc(118 + k + ns + ni);
@@ -182,7 +182,7 @@ int ax9Read937WriteCsvEx(const char *fileName, X9Parameters *param, X9Parameters
     (void)param2;
     if (!f) return rc;
     x9_outname(param, fileName, ".csv", out, sizeof out);
-    rc = p2_csv_write(f, out, param->eTiffOutput == 1);
+    rc = x9_csv_write(f, out, param->eTiffOutput == 1);
     x9_free(f);
     return rc;
 }
@@ -191,11 +191,11 @@ int ax9ReadCsvWrite937Ex(const char *fileName, X9Parameters *param, X9Parameters
 {
     int rc;
     char out[X9_MAXPATH * 2];
-    X9File *f = p2_csv_read(fileName, &rc);
+    X9File *f = x9_csv_read(fileName, &rc);
     (void)param2;
     if (!f) return rc;
     x9_outname(param, fileName, ".937", out, sizeof out);
-    rc = p2_write(f, out, conversions, 1);
+    rc = x9_write_conv(f, out, conversions, 1);
     x9_free(f);
     return rc;
 }
@@ -219,9 +219,9 @@ static int items_write(const char *fileName, X9Parameters *param, const char *ta
     for (int i = 0; i < f->nitem && rc == X9_OK; i++) {
         char route[32], onus[32], aux[32], amount[32], epc[4], seq[32];
         int ret = f->rec[f->item[i].rec0].type == 31;
-        p2_micr(f, i, route, onus, aux, amount);
-        p2_item_field(f, i, ret ? 31 : 25, ret ? 69 : 18, 1, epc);
-        p2_item_field(f, i, ret ? 31 : 25, ret ? 54 : 58, 15, seq);
+        x9_micr(f, i, route, onus, aux, amount);
+        x9_item_field(f, i, ret ? 31 : 25, ret ? 69 : 18, 1, epc);
+        x9_item_field(f, i, ret ? 31 : 25, ret ? 54 : 58, 15, seq);
         fprintf(fp, "%d,%d,%d", f->item[i].cl, f->item[i].bu, f->item[i].it);
         const char *vals[] = { aux, epc, route, onus, amount, seq };
         for (int k = 0; k < 6; k++) csv_put(fp, vals[k], -1, 0);
@@ -236,7 +236,7 @@ static int items_write(const char *fileName, X9Parameters *param, const char *ta
             put_image(fp, img, img ? n : 0, out, sit, &count);
         }
         fputc('\n', fp);
-        if (p2_stop(param, f->nitem, i + 1)) rc = X9_STOPPED;
+        if (x9_stop(param, f->nitem, i + 1)) rc = X9_STOPPED;
     }
     if (fclose(fp) != 0 && rc == X9_OK) rc = X9_IOERROR;
     x9_free(f);
@@ -281,7 +281,7 @@ static int items_read(const char *fileName, X9Parameters *param, X9Conversions *
     char *line = NULL, *fld[16], dest[16], orig[16], date[16], clid[16], now[8], t[160];
     size_t cap = 0;
     int rc = X9_OK, lastcl = -1, lastbu = -1, nbu = 0;
-    long long seq = p2_sequence(param);
+    long long seq = x9_sequence(param);
     time_t tt = time(NULL);
     strftime(now, sizeof now, "%H%M", localtime(&tt));
     if (getline(&line, &cap, fp) <= 0 || csv_split(line, fld, 16) < 5 || (strcmp(fld[0], "X9NSF") && strcmp(fld[0], "X9MAL"))) {
@@ -339,7 +339,7 @@ static int items_read(const char *fileName, X9Parameters *param, X9Conversions *
     x9_balance(o);
     char out[X9_MAXPATH * 2];
     x9_outname(param, fileName, ".937", out, sizeof out);
-    if (rc == X9_OK) rc = p2_write(o, out, conversions, 1);
+    if (rc == X9_OK) rc = x9_write_conv(o, out, conversions, 1);
     x9_free(o);
     return rc;
 }
@@ -366,8 +366,8 @@ int ax9Read937WriteSOP(const char *fileName, X9Parameters *param)
     for (int i = 0; i < f->nitem; i++) {
         const X9Item *it = &f->item[i];
         char route[32], onus[32], aux[32], amount[32], account[32], serial[32];
-        p2_micr(f, i, route, onus, aux, amount);
-        p2_split_onus(onus, aux, account, serial);
+        x9_micr(f, i, route, onus, aux, amount);
+        x9_split_onus(onus, aux, account, serial);
         long long a = x9_item_amount(f, i);
         fprintf(fp, "%4d %4d %6d  %-9s %-20s %-10s %14.2f\n", it->cl, it->bu, it->it, route, account, serial, a / 100.0);
         butotal += a; cltotal += a; total += a;
@@ -412,18 +412,18 @@ int ax9Read937Write180(const char *fileName, X9Parameters *param)
         int pos, len, fl;
         char kind;
         x9_get(r, 19, 9, v);
-        fprintf(fp, " <Record type=\"%02d\"%s>\n", r->type, param->bNonABAtoCredit && r->type == 25 && !p2_aba(v) ? " credit=\"yes\"" : "");
-        for (fl = 2; (r->type != 52 || fl <= 15) && p2_field(r, fl, &pos, &len, &kind) == 0; fl++) {
+        fprintf(fp, " <Record type=\"%02d\"%s>\n", r->type, param->bNonABAtoCredit && r->type == 25 && !x9_aba(v) ? " credit=\"yes\"" : "");
+        for (fl = 2; (r->type != 52 || fl <= 15) && x9_field(r, fl, &pos, &len, &kind) == 0; fl++) {
             if (r->type == 52 && fl == 14) continue;
             const X9FieldDef *d = x9_fielddef(r->type == 32 ? 26 : r->type == 35 ? 28 : r->type, fl);
             x9_get(r, pos, len < X9_MAXDATA ? len : X9_MAXDATA - 1, v);
-            p2_trim(v);
+            x9_trim(v);
             fprintf(fp, "  <Field n=\"%d\" name=\"%s\">", fl, d ? d->name : r->type == 52 ? "Image Reference Key" : "Data");
             xml_text(fp, v);
             fputs("</Field>\n", fp);
         }
         unsigned char *img; long n;
-        if (x9_image(r, &img, &n) == 0) { fputs("  <ImageData encoding=\"hex\">", fp); p2_hex(fp, img, n); fputs("</ImageData>\n", fp); }
+        if (x9_image(r, &img, &n) == 0) { fputs("  <ImageData encoding=\"hex\">", fp); x9_hex(fp, img, n); fputs("</ImageData>\n", fp); }
         fputs(" </Record>\n", fp);
     }
     fputs("</X9File>\n", fp);

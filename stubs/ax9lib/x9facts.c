@@ -60,7 +60,7 @@ int ax9BalanceFileEx(const char *fileName, X9Parameters *param, X9Parameters2 *p
     (void)param2;
     if (!f) return rc;
     x9_balance(f);
-    rc = p2_save(f, param, fileName, "_BALANCED.937", NULL, out, sizeof out);
+    rc = x9_save(f, param, fileName, "_BALANCED.937", NULL, out, sizeof out);
     x9_free(f);
     return rc;
 }
@@ -107,7 +107,7 @@ int ax9PrintReadyEx(const char *inputFileName, X9Parameters *param, X9Parameters
             if (pick) x9_pick_line(pick, it->cl, it->bu, it->it, what);
             if (bad++ < 20) x9_data(param, "Item %d,%d,%d: %s\n", it->cl, it->bu, it->it, what + 11);
         }
-        if (p2_stop(param, f->nitem, i + 1)) rc = X9_STOPPED;
+        if (x9_stop(param, f->nitem, i + 1)) rc = X9_STOPPED;
     }
     if (pick) fclose(pick);
     char msg[1024];

@@ -9,8 +9,8 @@
 
 static int locate_field(const X9File *f, const X9Parameters *p, int *rec, int *pos, int *len, char *kind)
 {
-    *rec = p2_locate(f, p->nCashLetter, p->nBundle, p->nItem, p->nRecord, p->nOccurrence);
-    return *rec >= 0 && p2_field(&f->rec[*rec], p->nField, pos, len, kind) == 0 ? X9_OK : X9_NOTFOUND;
+    *rec = x9_locate(f, p->nCashLetter, p->nBundle, p->nItem, p->nRecord, p->nOccurrence);
+    return *rec >= 0 && x9_field(&f->rec[*rec], p->nField, pos, len, kind) == 0 ? X9_OK : X9_NOTFOUND;
 }
 
 static int get_field(const X9File *f, X9Parameters *p)
@@ -31,7 +31,7 @@ static int put_value(X9Rec *r, int field, const X9Parameters *p)
 {
     int pos, len;
     char kind, v[X9_MAXDATA];
-    if (p2_field(r, field, &pos, &len, &kind) != 0) return X9_NOTFOUND;
+    if (x9_field(r, field, &pos, &len, &kind) != 0) return X9_NOTFOUND;
     snprintf(v, sizeof v, "%.*s", p->nDataLength > 0 ? p->nDataLength : 0, p->szData);
     int l = (int)strlen(v);
     if (l > len) return X9_BADPARAM;
@@ -143,11 +143,11 @@ int ax9TemplateEx(const char *fileName, const char *logFileName, X9Parameters *p
         if (at && param->szDestinationRouting[0]) x9_put(r, at, 9, param->szDestinationRouting);
         if (at && param->szCreatorRouting[0]) x9_put(r, at + 9, 9, param->szCreatorRouting);
     }
-    int rec = p2_locate(o, 1, 1, 1, param->nRecord, 1);
+    int rec = x9_locate(o, 1, 1, 1, param->nRecord, 1);
     rc = rec < 0 ? X9_NOTFOUND : put_value(&o->rec[rec], param->nField, param);
-    p2_fileset(o, param->nFileSet);
+    x9_fileset(o, param->nFileSet);
     x9_balance(o);
-    if (rc == X9_OK) rc = p2_save(o, param, fileName, "_TEMPLATE.937", conversions, out, sizeof out);
+    if (rc == X9_OK) rc = x9_save(o, param, fileName, "_TEMPLATE.937", conversions, out, sizeof out);
     x9_free(o); x9_free(f);
     return rc;
 }
@@ -187,7 +187,7 @@ int ax9Read937EndorseEx(const char *fileName, X9Parameters *param, X9Parameters2
     }
     x9_index(o);
     x9_balance(o);
-    rc = p2_save(o, param, fileName, "_ENDORSED.937", conversions, out, sizeof out);
+    rc = x9_save(o, param, fileName, "_ENDORSED.937", conversions, out, sizeof out);
     x9_data_clear(param);
     x9_data(param, "%d items endorsed into %s; the endorsement is not drawn on the images (an image engine's work)\n", n, out);
     x9_free(o); x9_free(f);

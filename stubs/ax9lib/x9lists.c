@@ -17,7 +17,7 @@ static int choose(const char *fileName, X9Parameters *param, int list, int del, 
     if (!f) return rc;
     char *keep = calloc(f->nitem + 1, 1);
     int n = 0;
-    if (list) n = p2_pick_keep(f, param->szAuxFileName, keep);
+    if (list) n = x9_pick_keep(f, param->szAuxFileName, keep);
     else {
         int i = x9_item_index(f, param->nCashLetter, param->nBundle, param->nItem);
         if (i >= 0) keep[i] = 1, n = 1;
@@ -26,7 +26,7 @@ static int choose(const char *fileName, X9Parameters *param, int list, int del, 
     if (del) for (int i = 0; i < f->nitem; i++) keep[i] = !keep[i];
     X9File *o = x9_subset(f, keep);
     x9_outname(param, fileName, suffix, out, sizeof out);
-    rc = csv ? p2_csv_write(o, out, 0) : x9_write(o, out, f->ebcdic, f->motorola);
+    rc = csv ? x9_csv_write(o, out, 0) : x9_write(o, out, f->ebcdic, f->motorola);
     if (!list) snprintf(param->szAuxFileName, X9_MAXPATH, "%.303s", out);
     x9_data_clear(param);
     x9_data(param, "%d of %d items written to %s\n", o->nitem, f->nitem, out);
@@ -49,18 +49,18 @@ static int insert(const char *fileName, X9Parameters *param, int after, int csv)
     if (!param->szAuxFileName[0]) return X9_NOINPUT;
     X9File *f = x9_read(fileName, &rc), *a = NULL;
     if (!f) return rc;
-    a = csv ? p2_csv_read(param->szAuxFileName, &rc) : x9_read(param->szAuxFileName, &rc);
+    a = csv ? x9_csv_read(param->szAuxFileName, &rc) : x9_read(param->szAuxFileName, &rc);
     int at = a ? x9_item_index(f, param->nCashLetter, param->nBundle, param->nItem) : -1;
     if (!a || at < 0) { x9_free(f); x9_free(a); return a ? X9_NOTFOUND : rc; }
     int pos = f->item[at].rec0 + (after ? f->item[at].nrec : 0);
     X9File *o = x9_new();
     o->ebcdic = f->ebcdic; o->motorola = f->motorola;
-    p2_copy(o, f, 0, pos);
-    for (int i = 0; i < a->nitem; i++) p2_copy_item(o, a, i);
-    p2_copy(o, f, pos, f->nrec);
+    x9_copy(o, f, 0, pos);
+    for (int i = 0; i < a->nitem; i++) x9_copy_item(o, a, i);
+    x9_copy(o, f, pos, f->nrec);
     x9_index(o);
     x9_balance(o);
-    rc = p2_save(o, param, fileName, after ? "_APPEND.937" : "_PREPEND.937", NULL, out, sizeof out);
+    rc = x9_save(o, param, fileName, after ? "_APPEND.937" : "_PREPEND.937", NULL, out, sizeof out);
     x9_data_clear(param);
     x9_data(param, "%d items inserted %s item %d,%d,%d into %s\n", a->nitem, after ? "after" : "before",
             param->nCashLetter, param->nBundle, param->nItem, out);
@@ -84,8 +84,8 @@ int ax9FindPick(const char *fileName, X9Parameters *param)
     X9File *f = x9_read(fileName, &rc);
     if (!f) return rc;
     char *keep = calloc(f->nitem + 1, 1);
-    int n = p2_find(f, param->szAuxFileName, param->nRecord, param->nField, param->nOccurrence, keep);
-    p2_name(param->szPickFileName, param, fileName, "_FIND.txt", out, sizeof out);
+    int n = x9_find(f, param->szAuxFileName, param->nRecord, param->nField, param->nOccurrence, keep);
+    x9_name(param->szPickFileName, param, fileName, "_FIND.txt", out, sizeof out);
     FILE *fp = n < 0 ? NULL : x9_fopen(out, "w");
     rc = fp ? X9_OK : X9_IOERROR;
     for (int i = 0; fp && i < f->nitem; i++)

@@ -65,7 +65,7 @@ int ax9AccountParse(X9Parameters *param, char *onusField, int nSizeOnus, char *a
             else if (onusField[i] != ' ') rest[nr++] = onusField[i];
         account[na] = rest[nr] = 0;
     } else {
-        p2_split_onus(onusField, auxOnusField, account, serial);
+        x9_split_onus(onusField, auxOnusField, account, serial);
         const char *at = account[0] ? strstr(onusField, account) : NULL;
         for (int i = 0; onusField[i] && nr < 127; i++)
             if (!at || i < at - onusField || i >= at - onusField + (int)strlen(account)) { if (onusField[i] != ' ') rest[nr++] = onusField[i]; }

@@ -40,8 +40,8 @@ static int returns(const char *fileName, X9Parameters *p, X9Conversions *conv, i
     char *keep = calloc(f->nitem + 1, 1);
     int at = how == R_ITEM ? x9_item_index(f, p->nCashLetter, p->nBundle, p->nItem) : -1;
     if (how == R_ITEM && at >= 0) keep[at] = 1;
-    if (how == R_FIND) n = p2_find(f, p->szAuxFileName, p->nRecord, p->nField, p->nOccurrence, keep);
-    if (how == R_LIST || how == R_ALL) n = p2_pick_keep(f, how == R_ALL && !p->szAuxFileName[0] ? "" : p->szAuxFileName, keep);
+    if (how == R_FIND) n = x9_find(f, p->szAuxFileName, p->nRecord, p->nField, p->nOccurrence, keep);
+    if (how == R_LIST || how == R_ALL) n = x9_pick_keep(f, how == R_ALL && !p->szAuxFileName[0] ? "" : p->szAuxFileName, keep);
     if (n < 0) { free(keep); x9_free(f); return X9_IOERROR; }
     n = 0;
     for (int i = 0; i < f->nitem; i++) n += keep[i] = keep[i] && f->rec[f->item[i].rec0].type == (forward ? 31 : 25);
@@ -50,7 +50,7 @@ static int returns(const char *fileName, X9Parameters *p, X9Conversions *conv, i
     free(keep);
     w->ebcdic = o->ebcdic; w->motorola = o->motorola;
     char reason = p->nDataLength > 0 && p->szData[0] ? p->szData[0] : 'U';
-    long long next = p2_sequence(p);
+    long long next = x9_sequence(p);
     const X9Rec *bundle = NULL;
     int pending33 = 0, done = 0;
     for (int i = 0; i < o->nrec && rc == X9_OK; i++) {
@@ -76,13 +76,13 @@ static int returns(const char *fileName, X9Parameters *p, X9Conversions *conv, i
                 x9_get(r, 3, 15, aux);
                 pending33 = strspn(aux, " ") < 15;
             } else {
-                int r33 = p2_locate(o, o->item[r->item].cl, o->item[r->item].bu, o->item[r->item].it, 33, 1);
+                int r33 = x9_locate(o, o->item[r->item].cl, o->item[r->item].bu, o->item[r->item].it, 33, 1);
                 if (r33 >= 0) copy_field(a, 3, &o->rec[r33], 21, 15);
                 copy_field(a, 18, r, 69, 1); copy_field(a, 19, r, 3, 9); copy_field(a, 28, r, 12, 20);
                 copy_field(a, 48, r, 32, 10); x9_put(a, 58, 15, seq); copy_field(a, 73, r, 45, 1);
                 x9_putnum(a, 77, 2, adds); copy_field(a, 80, r, 71, 1);
             }
-            if (p2_stop(p, n, ++done)) rc = X9_STOPPED;
+            if (x9_stop(p, n, ++done)) rc = X9_STOPPED;
             continue;
         }
         if (t == 33 && forward) continue;
@@ -93,7 +93,7 @@ static int returns(const char *fileName, X9Parameters *p, X9Conversions *conv, i
     }
     x9_index(w);
     x9_balance(w);
-    if (rc == X9_OK) rc = p2_save(w, p, fileName, forward ? "_FORWARD.937" : "_RETURN.937", conv, out, sizeof out);
+    if (rc == X9_OK) rc = x9_save(w, p, fileName, forward ? "_FORWARD.937" : "_RETURN.937", conv, out, sizeof out);
     if (how == R_ITEM) snprintf(p->szAuxFileName, X9_MAXPATH, "%.303s", out);
     x9_data_clear(p);
     x9_data(p, "%d items written to %s\n", n, out);

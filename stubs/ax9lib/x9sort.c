@@ -41,24 +41,24 @@ static void key_of(const X9File *f, int i, int kind, int record, int field, Key 
     int ret = f->rec[f->item[i].rec0].type == 31;
     memset(k, 0, sizeof *k);
     k->item = i;
-    p2_micr(f, i, route, onus, aux, amount);
+    x9_micr(f, i, route, onus, aux, amount);
     switch (kind) {
-    case K_SEQ: p2_item_field(f, i, ret ? 31 : 25, ret ? 54 : 58, 15, k->k[0]); break;
+    case K_SEQ: x9_item_field(f, i, ret ? 31 : 25, ret ? 54 : 58, 15, k->k[0]); break;
     case K_PAYOR: strcpy(k->k[0], route); break;
-    case K_BOFDACCT: p2_item_field(f, i, ret ? 32 : 26, 36, 18, k->k[1]); /* fall through */
-    case K_BOFD: p2_item_field(f, i, ret ? 32 : 26, 4, 9, k->k[0]); break;
+    case K_BOFDACCT: x9_item_field(f, i, ret ? 32 : 26, 36, 18, k->k[1]); /* fall through */
+    case K_BOFD: x9_item_field(f, i, ret ? 32 : 26, 4, 9, k->k[0]); break;
     case K_FIELD: {
-        int r = p2_locate(f, f->item[i].cl, f->item[i].bu, f->item[i].it, record, 1), pos, len;
+        int r = x9_locate(f, f->item[i].cl, f->item[i].bu, f->item[i].it, record, 1), pos, len;
         char kind2;
-        if (r >= 0 && p2_field(&f->rec[r], field, &pos, &len, &kind2) == 0 && len < 48) x9_get(&f->rec[r], pos, len, k->k[0]);
-        p2_trim(k->k[0]);
+        if (r >= 0 && x9_field(&f->rec[r], field, &pos, &len, &kind2) == 0 && len < 48) x9_get(&f->rec[r], pos, len, k->k[0]);
+        x9_trim(k->k[0]);
         break;
     }
     case K_MICR:
         strcpy(k->k[0], route);
-        p2_split_onus(onus, aux, k->k[1], k->k[2]);
+        x9_split_onus(onus, aux, k->k[1], k->k[2]);
         strcpy(k->k[3], amount);
-        p2_item_field(f, i, ret ? 31 : 25, ret ? 69 : 18, 1, k->k[4]);
+        x9_item_field(f, i, ret ? 31 : 25, ret ? 69 : 18, 1, k->k[4]);
         break;
     default:
         strcpy(k->k[0], route); strcpy(k->k[1], onus); strcpy(k->k[2], aux);
@@ -75,7 +75,7 @@ static Key *keys(const X9File *f, int kind, int record, int field, const char *l
     FILE *fp = listFile && *listFile ? x9_fopen(listFile, "r") : NULL;
     *rc = listFile && *listFile && !fp ? X9_IOERROR : X9_OK;
     while (fp && fgets(line, sizeof line, fp)) {
-        p2_trim(line);
+        x9_trim(line);
         if (!line[0]) continue;
         list = realloc(list, (n + 1) * sizeof *list);
         snprintf(list[n++], 48, "%.47s", line);
@@ -109,16 +109,16 @@ static int write_order(const X9File *f, const Key *k, X9Parameters *p, const cha
     int *order = malloc((f->nitem + 1) * sizeof *order), rc;
     char out[X9_MAXPATH * 2];
     for (int i = 0; i < f->nitem; i++) order[i] = k[i].item;
-    X9File *o = p2_begin(f);
+    X9File *o = x9_begin(f);
     for (int c = 0; c < f->ncl; c++) {
-        p2_cl(o, f, c, 0);
+        x9_cl(o, f, c, 0);
         for (int b = f->cl[c].bundle0; b < f->cl[c].bundle0 + f->cl[c].nbundles; b++)
-            p2_bundle(o, f, b, order + f->bundle[b].item0, f->bundle[b].nitems);
-        p2_cl(o, f, c, 1);
+            x9_bundle(o, f, b, order + f->bundle[b].item0, f->bundle[b].nitems);
+        x9_cl(o, f, c, 1);
     }
-    p2_end(o, f);
-    p2_fileset(o, p->nFileSet);
-    rc = p2_save(o, p, fileName, suffix, NULL, out, sizeof out);
+    x9_end(o, f);
+    x9_fileset(o, p->nFileSet);
+    rc = x9_save(o, p, fileName, suffix, NULL, out, sizeof out);
     x9_data_clear(p);
     x9_data(p, "%d items sorted into %s\n", f->nitem, out);
     x9_free(o); free(order);
@@ -133,7 +133,7 @@ static int sort_job(const char *fileName, X9Parameters *p, int kind, const int *
     Key *k = keys(f, kind, p->nRecord, p->nField, listFile, &rc);
     if (rc == X9_OK) {
         sort_cls(f, k, d);
-        rc = p2_stop(p, f->nitem, f->nitem) ? X9_STOPPED : write_order(f, k, p, fileName, "_SORT.937");
+        rc = x9_stop(p, f->nitem, f->nitem) ? X9_STOPPED : write_order(f, k, p, fileName, "_SORT.937");
     }
     free(k); x9_free(f);
     return rc;
@@ -170,21 +170,21 @@ int ax9GroupAccount(const char *fileName, X9Parameters *param)
     if (rc == X9_OK) {
         sort_cls(f, k, acct);
         for (int i = 0; i < f->nitem; i++) order[i] = k[i].item;
-        X9File *o = p2_begin(f);
+        X9File *o = x9_begin(f);
         for (int c = 0; c < f->ncl; c++) {
             int b0 = f->cl[c].nbundles ? f->cl[c].bundle0 : -1, a = b0 >= 0 ? f->bundle[b0].item0 : 0, end = a;
             for (int b = 0; b < f->cl[c].nbundles; b++) end += f->bundle[b0 + b].nitems;
-            p2_cl(o, f, c, 0);
+            x9_cl(o, f, c, 0);
             for (int s = a, e; s < end; s = e) {
                 for (e = s + 1; e < end && !strcmp(k[e].k[1], k[s].k[1]); e++) ;
-                p2_bundle(o, f, b0, order + s, e - s);
+                x9_bundle(o, f, b0, order + s, e - s);
             }
-            p2_cl(o, f, c, 1);
+            x9_cl(o, f, c, 1);
         }
-        p2_end(o, f);
-        p2_renumber(o);
-        p2_fileset(o, param->nFileSet);
-        rc = p2_save(o, param, fileName, "_GROUP.937", NULL, out, sizeof out);
+        x9_end(o, f);
+        x9_renumber(o);
+        x9_fileset(o, param->nFileSet);
+        rc = x9_save(o, param, fileName, "_GROUP.937", NULL, out, sizeof out);
         x9_data_clear(param);
         x9_data(param, "%d items in %d bundles written to %s\n", f->nitem, o->nbundle, out);
         x9_free(o);
@@ -231,7 +231,7 @@ static int dups(const char *fileName, X9Parameters *param, int *count, int start
     memcpy(g, k, f->nitem * sizeof *g);
     memcpy(dirs, all4, sizeof dirs);
     qsort(g, f->nitem, sizeof *g, cmpkey);
-    p2_name(param->szPickFileName, param, fileName, "_DUPS.txt", out, sizeof out);
+    x9_name(param->szPickFileName, param, fileName, "_DUPS.txt", out, sizeof out);
     FILE *pick = x9_fopen(out, "w"), *two = extra->szPickFileTwo[0] ? x9_fopen(extra->szPickFileTwo, "w") : NULL;
     *count = 0;
     for (int i = 1; pick && i < f->nitem; i++) {
@@ -288,7 +288,7 @@ static int history(const char *fileName, const char *histName, X9Parameters *par
     for (int i = 0; i < f->nitem && rc == X9_OK; i++) {
         char route[32], onus[32], aux[32], amount[32], key[128];
         int j;
-        p2_micr(f, i, route, onus, aux, amount);
+        x9_micr(f, i, route, onus, aux, amount);
         snprintf(key, sizeof key, "%s,%s,%s,%s", route, onus, aux, amount);
         for (j = 0; j < n && strcmp(seen[j], key); j++) ;
         if (j < n) { if (found++ < 40) x9_data(param, "Item %d,%d,%d is a duplicate: %s\n", f->item[i].cl, f->item[i].bu, f->item[i].it, key); continue; }

@@ -10,17 +10,17 @@
 static void put_cl(X9File *o, const X9File *f, int c, int merge, int max, const int *all)
 {
     const X9CashLetter *cl = &f->cl[c];
-    p2_cl(o, f, c, 0);
+    x9_cl(o, f, c, 0);
     if (merge && cl->nbundles) {
         int n = 0;
         for (int k = 0; k < cl->nbundles; k++) n += f->bundle[cl->bundle0 + k].nitems;
-        p2_bundle(o, f, cl->bundle0, all + f->bundle[cl->bundle0].item0, n);
+        x9_bundle(o, f, cl->bundle0, all + f->bundle[cl->bundle0].item0, n);
     } else
         for (int b = cl->bundle0; b < cl->bundle0 + cl->nbundles; b++) {
             int n = f->bundle[b].nitems, step = max > 0 && max < n ? max : n ? n : 1;
-            for (int k = 0; k == 0 || k < n; k += step) p2_bundle(o, f, b, all + f->bundle[b].item0 + k, n - k < step ? n - k : step);
+            for (int k = 0; k == 0 || k < n; k += step) x9_bundle(o, f, b, all + f->bundle[b].item0 + k, n - k < step ? n - k : step);
         }
-    p2_cl(o, f, c, 1);
+    x9_cl(o, f, c, 1);
 }
 
 static int *indexes(int n)
@@ -54,17 +54,17 @@ static int split(const char *fileName, X9Parameters *param, int bundles)
     for (int c = 0; c < f->ncl; c++)
         for (int k = 0; k < (bundles ? f->cl[c].nbundles : 1); k++) {
             int b = f->cl[c].bundle0 + k;
-            X9File *o = p2_begin(f);
+            X9File *o = x9_begin(f);
             if (bundles) {
-                p2_cl(o, f, c, 0);
-                p2_bundle(o, f, b, all + f->bundle[b].item0, f->bundle[b].nitems);
-                p2_cl(o, f, c, 1);
+                x9_cl(o, f, c, 0);
+                x9_bundle(o, f, b, all + f->bundle[b].item0, f->bundle[b].nitems);
+                x9_cl(o, f, c, 1);
                 snprintf(suffix, sizeof suffix, "_%d_%d.937", c + 1, k + 1);
             } else {
                 put_cl(o, f, c, 0, 0, all);
                 snprintf(suffix, sizeof suffix, "_%d.937", c + 1);
             }
-            p2_end(o, f);
+            x9_end(o, f);
             if (write_part(o, param, fileName, suffix, &rc) == X9_OK) x9_data(param, "%s%s\n", x9_basename(fileName), suffix);
         }
     free(all); x9_free(f);
@@ -81,7 +81,7 @@ static int join(char names[][X9_MAXPATH], int n, const char *fileName, X9Paramet
     char out[X9_MAXPATH * 2];
     X9File *first = x9_read(names[0], &rc), *o;
     if (!first) return rc;
-    o = p2_begin(first);
+    o = x9_begin(first);
     for (int i = 0; i < n && rc == X9_OK; i++) {
         X9File *g = i ? x9_read(names[i], &rc) : first;
         if (!g) break;
@@ -89,10 +89,10 @@ static int join(char names[][X9_MAXPATH], int n, const char *fileName, X9Paramet
         for (int c = 0; c < g->ncl; c++) put_cl(o, g, c, 0, 0, all);
         free(all);
         if (g != first) x9_free(g);
-        if (p2_stop(param, n, i + 1)) rc = X9_STOPPED;
+        if (x9_stop(param, n, i + 1)) rc = X9_STOPPED;
     }
-    p2_end(o, first);
-    if (rc == X9_OK) rc = p2_save(o, param, fileName, "_MERGED.937", NULL, out, sizeof out);
+    x9_end(o, first);
+    if (rc == X9_OK) rc = x9_save(o, param, fileName, "_MERGED.937", NULL, out, sizeof out);
     x9_data_clear(param);
     if (rc == X9_OK) x9_data(param, "%d files merged into %s\n", n, out);
     x9_free(o); x9_free(first);
@@ -117,7 +117,7 @@ int ax9MergeFiles(const char *fileName, X9Parameters *param)
     FILE *fp = x9_fopen(fileName, "r");
     if (!fp) return X9_IOERROR;
     while (fgets(line, sizeof line, fp)) {
-        p2_trim(line);
+        x9_trim(line);
         if (!line[0]) continue;
         names = realloc(names, (n + 1) * sizeof *names);
         strcpy(names[n++], line);
@@ -137,16 +137,16 @@ static int restructure(const char *fileName, X9Parameters *param, X9Conversions 
     X9File *f = x9_read(fileName, &rc);
     if (!f) return rc;
     all = indexes(f->nitem);
-    X9File *o = p2_begin(f);
+    X9File *o = x9_begin(f);
     if (mode == 0 && f->ncl) {
-        p2_cl(o, f, 0, 0);
-        for (int b = 0; b < f->nbundle; b++) p2_bundle(o, f, b, all + f->bundle[b].item0, f->bundle[b].nitems);
-        p2_cl(o, f, 0, 1);
+        x9_cl(o, f, 0, 0);
+        for (int b = 0; b < f->nbundle; b++) x9_bundle(o, f, b, all + f->bundle[b].item0, f->bundle[b].nitems);
+        x9_cl(o, f, 0, 1);
     }
     for (int c = 0; mode && c < f->ncl; c++) put_cl(o, f, c, mode == 1, mode == 2 ? param->nMaxBundleItems : 0, all);
-    p2_end(o, f);
-    if (mode == 2) p2_renumber(o);
-    rc = p2_save(o, param, fileName, suffix, conversions, out, sizeof out);
+    x9_end(o, f);
+    if (mode == 2) x9_renumber(o);
+    rc = x9_save(o, param, fileName, suffix, conversions, out, sizeof out);
     x9_data_clear(param);
     x9_data(param, "%d cash letters, %d bundles written to %s\n", o->ncl, o->nbundle, out);
     free(all); x9_free(o); x9_free(f);

@@ -4,7 +4,7 @@
 #include <ctype.h>
 #include "x9util.h"
 
-void p2_name(const char *explicit_, const X9Parameters *p, const char *src, const char *suffix, char *out, int size)
+void x9_name(const char *explicit_, const X9Parameters *p, const char *src, const char *suffix, char *out, int size)
 {
     if (explicit_ && *explicit_) { x9_path(out, size, explicit_); return; }
     X9Parameters q;
@@ -13,7 +13,7 @@ void p2_name(const char *explicit_, const X9Parameters *p, const char *src, cons
     x9_outname(&q, src, suffix, out, size);
 }
 
-int p2_write(X9File *f, const char *path, const X9Conversions *c, int convertImages)
+int x9_write_conv(X9File *f, const char *path, const X9Conversions *c, int convertImages)
 {
     int eb = c && (c->convertToChar == 1 || c->convertToChar == 2) ? c->convertToChar == 1 : f->ebcdic;
     int mo = c && (c->convertToByte == 1 || c->convertToByte == 2) ? c->convertToByte == 2 : f->motorola;
@@ -26,13 +26,13 @@ int p2_write(X9File *f, const char *path, const X9Conversions *c, int convertIma
     return x9_write(f, path, eb, mo);
 }
 
-int p2_save(X9File *f, const X9Parameters *p, const char *src, const char *suffix, const X9Conversions *c, char *out, int size)
+int x9_save(X9File *f, const X9Parameters *p, const char *src, const char *suffix, const X9Conversions *c, char *out, int size)
 {
     x9_outname(p, src, suffix, out, size);
-    return p2_write(f, out, c, p->bConvertImages);
+    return x9_write_conv(f, out, c, p->bConvertImages);
 }
 
-int p2_locate(const X9File *f, int cl, int bu, int it, int type, int occ)
+int x9_locate(const X9File *f, int cl, int bu, int it, int type, int occ)
 {
     if (occ < 1) occ = 1;
     if (type == 1 || type == 99) {
@@ -64,7 +64,7 @@ static const X9FieldDef addendum33[] = {
     {33,6,59,22,'A',"Payor Account Name"},
 };
 
-int p2_field(const X9Rec *r, int field, int *pos, int *len, char *kind)
+int x9_field(const X9Rec *r, int field, int *pos, int *len, char *kind)
 {
     int type = r->type == 32 ? 26 : r->type == 35 ? 28 : r->type;
     const X9FieldDef *d = type == 33 ? (field >= 1 && field <= 6 ? &addendum33[field - 1] : NULL) : x9_fielddef(type, field);
@@ -82,79 +82,79 @@ int p2_field(const X9Rec *r, int field, int *pos, int *len, char *kind)
     return -1;
 }
 
-void p2_trim(char *s)
+void x9_trim(char *s)
 {
     size_t l = strlen(s);
     while (l && (s[l - 1] == ' ' || s[l - 1] == '\r' || s[l - 1] == '\n')) s[--l] = 0;
 }
 
-void p2_copy(X9File *o, const X9File *f, int a, int b)
+void x9_copy(X9File *o, const X9File *f, int a, int b)
 {
     for (int i = a; i < b; i++) x9_add(o, f->rec[i].d, f->rec[i].len);
 }
 
-void p2_copy_item(X9File *o, const X9File *f, int item)
+void x9_copy_item(X9File *o, const X9File *f, int item)
 {
-    p2_copy(o, f, f->item[item].rec0, f->item[item].rec0 + f->item[item].nrec);
+    x9_copy(o, f, f->item[item].rec0, f->item[item].rec0 + f->item[item].nrec);
 }
 
-X9Rec *p2_copy_or_blank(X9File *o, const X9File *f, int i, int type)
+X9Rec *x9_copy_or_blank(X9File *o, const X9File *f, int i, int type)
 {
     return i >= 0 ? x9_add(o, f->rec[i].d, f->rec[i].len) : x9_add_blank(o, type);
 }
 
-X9File *p2_begin(const X9File *f)
+X9File *x9_begin(const X9File *f)
 {
     X9File *o = x9_new();
     o->ebcdic = f->ebcdic; o->motorola = f->motorola;
-    p2_copy_or_blank(o, f, f->hdr, 1);
+    x9_copy_or_blank(o, f, f->hdr, 1);
     return o;
 }
 
-void p2_cl(X9File *o, const X9File *f, int c, int end)
+void x9_cl(X9File *o, const X9File *f, int c, int end)
 {
-    p2_copy_or_blank(o, f, c < 0 ? -1 : end ? f->cl[c].ctl : f->cl[c].hdr, end ? 90 : 10);
+    x9_copy_or_blank(o, f, c < 0 ? -1 : end ? f->cl[c].ctl : f->cl[c].hdr, end ? 90 : 10);
     for (int i = 0; c >= 0 && !end && i < f->nrec; i++)
-        if (f->rec[i].cl == c && f->rec[i].bundle < 0 && f->rec[i].type != 10 && f->rec[i].type != 90) p2_copy(o, f, i, i + 1);
+        if (f->rec[i].cl == c && f->rec[i].bundle < 0 && f->rec[i].type != 10 && f->rec[i].type != 90) x9_copy(o, f, i, i + 1);
 }
 
-void p2_bundle(X9File *o, const X9File *f, int b, const int *items, int n)
+void x9_bundle(X9File *o, const X9File *f, int b, const int *items, int n)
 {
-    p2_copy_or_blank(o, f, b >= 0 ? f->bundle[b].hdr : -1, 20);
+    x9_copy_or_blank(o, f, b >= 0 ? f->bundle[b].hdr : -1, 20);
     for (int i = 0; b >= 0 && i < f->nrec; i++)
-        if (f->rec[i].bundle == b && f->rec[i].item < 0 && f->rec[i].type != 20 && f->rec[i].type != 70) p2_copy(o, f, i, i + 1);
-    for (int k = 0; k < n; k++) p2_copy_item(o, f, items[k]);
-    p2_copy_or_blank(o, f, b >= 0 ? f->bundle[b].ctl : -1, 70);
+        if (f->rec[i].bundle == b && f->rec[i].item < 0 && f->rec[i].type != 20 && f->rec[i].type != 70) x9_copy(o, f, i, i + 1);
+    for (int k = 0; k < n; k++) x9_copy_item(o, f, items[k]);
+    x9_copy_or_blank(o, f, b >= 0 ? f->bundle[b].ctl : -1, 70);
 }
 
-void p2_end(X9File *o, const X9File *f)
+void x9_end(X9File *o, const X9File *f)
 {
-    p2_copy_or_blank(o, f, f->ctl, 99);
+    x9_copy_or_blank(o, f, f->ctl, 99);
     x9_index(o);
     x9_balance(o);
 }
 
-void p2_item_field(const X9File *f, int item, int type, int pos, int len, char *out)
+void x9_item_field(const X9File *f, int item, int type, int pos, int len, char *out)
 {
     const X9Item *it = &f->item[item];
     out[0] = 0;
     for (int k = 0; k < it->nrec; k++)
         if (f->rec[it->rec0 + k].type == type) { x9_get(&f->rec[it->rec0 + k], pos, len, out); break; }
-    p2_trim(out);
+    x9_trim(out);
 }
 
-void p2_micr(const X9File *f, int item, char *route, char *onus, char *aux, char *amount)
+void x9_micr(const X9File *f, int item, char *route, char *onus, char *aux, char *amount)
 {
     int ret = f->rec[f->item[item].rec0].type == 31;
-    p2_item_field(f, item, ret ? 31 : 25, ret ? 3 : 19, 9, route);
-    p2_item_field(f, item, ret ? 31 : 25, ret ? 12 : 28, 20, onus);
-    p2_item_field(f, item, ret ? 33 : 25, ret ? 21 : 3, 15, aux);
-    p2_item_field(f, item, ret ? 31 : 25, ret ? 32 : 48, 10, amount);
+    x9_item_field(f, item, ret ? 31 : 25, ret ? 3 : 19, 9, route);
+    x9_item_field(f, item, ret ? 31 : 25, ret ? 12 : 28, 20, onus);
+    x9_item_field(f, item, ret ? 33 : 25, ret ? 21 : 3, 15, aux);
+    x9_item_field(f, item, ret ? 31 : 25, ret ? 32 : 48, 10, amount);
 }
 
 /* The account is the longest of the on-us field's parts between on-us symbols ('/'); the serial
  * is the auxiliary on-us when there is one, else the last other part. */
-void p2_split_onus(const char *onus, const char *aux, char *account, char *serial)
+void x9_split_onus(const char *onus, const char *aux, char *account, char *serial)
 {
     char parts[8][32];
     int n = 0, best = -1;
@@ -171,7 +171,7 @@ void p2_split_onus(const char *onus, const char *aux, char *account, char *seria
     for (int i = n - 1; i >= 0 && !serial[0]; i--) if (i != best) strcpy(serial, parts[i]);
 }
 
-int p2_aba(const char *r)
+int x9_aba(const char *r)
 {
     static const int w[9] = { 3, 7, 1, 3, 7, 1, 3, 7, 1 };
     int sum = 0;
@@ -179,7 +179,7 @@ int p2_aba(const char *r)
     return r[9] == 0 && sum % 10 == 0;
 }
 
-long long p2_sequence(const X9Parameters *p)
+long long x9_sequence(const X9Parameters *p)
 {
     long long v = 0;
     int n = 0;
@@ -203,14 +203,14 @@ static int same(const char *a, const char *b)
     return la == lb && strncmp(a, b, la) == 0;
 }
 
-int p2_find(const X9File *f, const char *valuesFile, int record, int field, int occ, char *keep)
+int x9_find(const X9File *f, const char *valuesFile, int record, int field, int occ, char *keep)
 {
     FILE *fp = x9_fopen(valuesFile, "r");
     if (!fp) return -1;
     char (*values)[256] = NULL, line[256];
     int nv = 0, count = 0;
     while (fgets(line, sizeof line, fp)) {
-        p2_trim(line);
+        x9_trim(line);
         if (!line[0]) continue;
         values = realloc(values, (nv + 1) * sizeof *values);
         strcpy(values[nv++], line);
@@ -220,9 +220,9 @@ int p2_find(const X9File *f, const char *valuesFile, int record, int field, int 
         const X9Item *it = &f->item[i];
         keep[i] = 0;
         for (int o = occ > 0 ? occ : 1; !keep[i]; o++) {
-            int r = p2_locate(f, it->cl, it->bu, it->it, record, o), pos, len;
+            int r = x9_locate(f, it->cl, it->bu, it->it, record, o), pos, len;
             char kind, v[256];
-            if (r < 0 || p2_field(&f->rec[r], field, &pos, &len, &kind) != 0) break;
+            if (r < 0 || x9_field(&f->rec[r], field, &pos, &len, &kind) != 0) break;
             x9_get(&f->rec[r], pos, len < 255 ? len : 255, v);
             for (int k = 0; k < nv && !keep[i]; k++) keep[i] = (char)same(v, values[k]);
             if (occ > 0 || record == 1 || record == 99 || record == 10 || record == 90 || record == 20 || record == 70) break;
@@ -233,7 +233,7 @@ int p2_find(const X9File *f, const char *valuesFile, int record, int field, int 
     return count;
 }
 
-int p2_pick_keep(const X9File *f, const char *path, char *keep)
+int x9_pick_keep(const X9File *f, const char *path, char *keep)
 {
     X9Addr *list;
     int n = path && *path ? x9_pick_read(path, &list) : 0, count = 0;
@@ -246,19 +246,19 @@ int p2_pick_keep(const X9File *f, const char *path, char *keep)
     return count;
 }
 
-int p2_stop(X9Parameters *p, int total, int cur) { return x9_progress(p, total, cur, "Processing items"); }
+int x9_stop(X9Parameters *p, int total, int cur) { return x9_progress(p, total, cur, "Processing items"); }
 
-void p2_fileset(X9File *f, int index)
+void x9_fileset(X9File *f, int index)
 {
     if (f->hdr >= 0 && index >= 1 && index <= 36) x9_put(&f->rec[f->hdr], 73, 1, (char[]){ "ABCDEFGHIJKLMNOPQRSTUVWXYZ0123456789"[index - 1], 0 });
 }
 
-void p2_hex(FILE *fp, const unsigned char *d, long n)
+void x9_hex(FILE *fp, const unsigned char *d, long n)
 {
     for (long i = 0; i < n; i++) fprintf(fp, "%02X", d[i]);
 }
 
-unsigned char *p2_unhex(const char *s, long *len)
+unsigned char *x9_unhex(const char *s, long *len)
 {
     long n = (long)strlen(s) / 2;
     unsigned char *d = malloc(n + 1);
@@ -271,7 +271,7 @@ unsigned char *p2_unhex(const char *s, long *len)
     return d;
 }
 
-void p2_renumber(X9File *f)
+void x9_renumber(X9File *f)
 {
     for (int c = 0; c < f->ncl; c++)
         for (int k = 0; k < f->cl[c].nbundles; k++) {
