@@ -7,7 +7,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 namespace MelsaRia.X9Lib.Tests
 {
     /// <summary>Conversions to CSV, NSF, MAL, SOP and X9.180, and back.</summary>
-    public class ConvertTests : Part2Test
+    public class ConvertTests : LibraryCallTest
     {
         [Fact]
         public void ConvertToOtherForms_AndBack_KeepTheRecords()

@@ -6,7 +6,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 namespace MelsaRia.X9Lib.Tests
 {
     /// <summary>Counts, file type, balance and readiness of a file, and the error paths of part 2.</summary>
-    public class FactsTests : Part2Test
+    public class FactsTests : LibraryCallTest
     {
         [Fact]
         public void GetItemsInFile_GetFileType_CountItemsAndTellTheForm()

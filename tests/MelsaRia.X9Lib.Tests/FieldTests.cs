@@ -7,7 +7,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 namespace MelsaRia.X9Lib.Tests
 {
     /// <summary>Fields read and written, the TOC, template and endorsement, MICR and account parsing.</summary>
-    public class FieldTests : Part2Test
+    public class FieldTests : LibraryCallTest
     {
         [Fact]
         public void GetField_SetField_SetAllFields_TOC_ReadAndWriteFields()

@@ -7,7 +7,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 namespace MelsaRia.X9Lib.Tests
 {
     /// <summary>Items copied, deleted, selected, inserted and found.</summary>
-    public class ListTests : Part2Test
+    public class ListTests : LibraryCallTest
     {
         [Fact]
         public void ItemCopy_ItemDelete_Select_WriteTheChosenItems()

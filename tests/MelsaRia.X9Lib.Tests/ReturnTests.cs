@@ -6,7 +6,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 namespace MelsaRia.X9Lib.Tests
 {
     /// <summary>Return files, and returns turned back into forward items.</summary>
-    public class ReturnTests : Part2Test
+    public class ReturnTests : LibraryCallTest
     {
         static string Reasons(string path) => string.Concat(Recs(path).Where(r => B.Text(r, 1, 2) == "31").Select(r => B.Text(r, 42, 1)));
 

@@ -8,7 +8,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 namespace MelsaRia.X9Lib.Tests
 {
     /// <summary>Split and merge, sorts and duplicates.</summary>
-    public class SortTests : Part2Test
+    public class SortTests : LibraryCallTest
     {
         static int Count(string types, string type) => Regex.Matches(types, type).Count;
 

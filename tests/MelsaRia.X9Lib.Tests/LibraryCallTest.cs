@@ -9,7 +9,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 namespace MelsaRia.X9Lib.Tests
 {
     /// <summary>A temporary folder and ways to read back what the library's calls wrote.</summary>
-    public abstract class Part2Test
+    public abstract class LibraryCallTest
     {
         protected readonly string dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), "x9p" + Guid.NewGuid().ToString("N"))).FullName;
         protected const X9Result Ok = X9Result.Success;
