@@ -5,7 +5,7 @@ using B = MelsaRia.X9Lib.Tests.X9FileBuilder;
 
 namespace MelsaRia.X9Lib.Tests
 {
-    /// <summary>Counts, file type, balance and readiness of a file, and the error paths of part 2.</summary>
+    /// <summary>Counts, file type, balance and readiness of a file, and the error paths of the library calls.</summary>
     public class FactsTests : LibraryCallTest
     {
         [Fact]
