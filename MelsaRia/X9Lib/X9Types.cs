@@ -1,5 +1,3 @@
-using System;
-
 namespace MelsaRia.X9Lib
 {
     /// <summary>

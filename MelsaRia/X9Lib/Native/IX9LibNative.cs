@@ -1,4 +1,3 @@
-using System.Text;
 using MelsaRia.Licensing;
 
 namespace MelsaRia.X9Lib.Native

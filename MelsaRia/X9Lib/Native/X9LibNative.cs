@@ -2,7 +2,6 @@ using System;
 using System.Text;
 using System.Runtime.InteropServices;
 using MelsaRia.Tools;
-using MelsaRia.X9Lib;
 using MelsaRia.Licensing;
 
 namespace MelsaRia.X9Lib.Native
