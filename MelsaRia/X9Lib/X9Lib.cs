@@ -26,7 +26,6 @@ namespace MelsaRia.X9Lib
         internal IX9LibNative oNative;
 
         FormProgress formProgress;
-        X9ProgressDelegate del;
 
         public X9Lib()
         {
@@ -306,7 +305,6 @@ namespace MelsaRia.X9Lib
                 // ProgressCallback and drives the dialog, so the engine never calls user code
                 // directly.
                 p.callback = DefaultProgressCallback;
-                del = ProgressCallback;
                 // The fixed widths 16 and 20 are the byte-array sizes the native structure expects
                 // for the sequence and account fields.
                 p.arSequence = axConvert.StrToByteArray(SequenceNumber, 16);
