@@ -307,8 +307,8 @@ namespace MelsaRia.X9Lib
                 p.callback = DefaultProgressCallback;
                 // The fixed widths 16 and 20 are the byte-array sizes the native structure expects
                 // for the sequence and account fields.
-                p.arSequence = axConvert.StrToByteArray(SequenceNumber, 16);
-                p.arAccount = axConvert.StrToByteArray(AccountNumber, 20);
+                p.arSequence = axConvert.StrToByteArray(SequenceNumber, Global.MaxSequence);
+                p.arAccount = axConvert.StrToByteArray(AccountNumber, Global.MaxAccount);
                 // By default there is no data buffer. Overloads that need output text replace this
                 // with a 3072-character buffer.
                 p.nDataLength = 0;
@@ -328,8 +328,8 @@ namespace MelsaRia.X9Lib
             X9Result rc = Start(out p);
             // Output operations read their text from szData after the call. 3072 is the capacity
             // that nDataLength reports to the engine, and the two must stay equal.
-            axString.InitStr(3072, ref p.szData, out sb);
-            p.nDataLength = 3072;
+            axString.InitStr(Global.MaxData, ref p.szData, out sb);
+            p.nDataLength = Global.MaxData;
             return rc;
         }
 
@@ -386,12 +386,12 @@ namespace MelsaRia.X9Lib
             // With no input the buffer is blank. Otherwise the input is placed at the start of the
             // 3072-character buffer, and the engine both reads and writes the same field.
             if (string.IsNullOrEmpty(input))
-                axString.InitStr(3072, ref p.szData, out sb);
+                axString.InitStr(Global.MaxData, ref p.szData, out sb);
             else
-                axString.InitStr(input, 3072, ref p.szData, out sb);
+                axString.InitStr(input, Global.MaxData, ref p.szData, out sb);
             // This is the buffer capacity, not the input length. Callers that pass real data, such
             // as SetField and Template, overwrite it with data.Length afterwards.
-            p.nDataLength = 3072;
+            p.nDataLength = Global.MaxData;
             return rc;
         }
 
@@ -1099,7 +1099,7 @@ namespace MelsaRia.X9Lib
                 param.szAuxFileName = auxFileName;
                 param.szCreatorRouting = creatorRouting;
                 param.szCreatorDate = creatorDate;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 var conversions = new X9Conversions();
                 LogX9Parameters(fileName, param);
                 LogX9Conversions(fileName, conversions);
@@ -1317,8 +1317,8 @@ namespace MelsaRia.X9Lib
             X9Result lastResult = LastResult;
             var param = new X9Parameters();
             StringBuilder sb;
-            axString.InitStr(3072, ref param.szData, out sb);
-            param.nDataLength = 3072;
+            axString.InitStr(Global.MaxData, ref param.szData, out sb);
+            param.nDataLength = Global.MaxData;
             // No progress callback for a message lookup, so the dialog is never touched.
             param.callback = null;
             try
@@ -1526,7 +1526,7 @@ namespace MelsaRia.X9Lib
                 StringBuilder auxSb;
                 // Clears the auxiliary name to an empty 304-character buffer, which overwrites
                 // AuxillaryFile. The engine can then write a name back into this field.
-                axString.InitStr(304, ref param.szAuxFileName, out auxSb);
+                axString.InitStr(Global.MaxPath, ref param.szAuxFileName, out auxSb);
                 // Only the single return-code character in szData is meaningful to the engine.
                 param.nDataLength = 1;
                 param.szCreatorRouting = creatorRouting;
@@ -1534,7 +1534,7 @@ namespace MelsaRia.X9Lib
                 param.nCashLetter = cashLetter;
                 param.nBundle = bundle;
                 param.nItem = item;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 var conversions = new X9Conversions();
                 LogX9Parameters(fileName, param);
                 LogX9Conversions(fileName, conversions);
@@ -1831,7 +1831,7 @@ namespace MelsaRia.X9Lib
                 StringBuilder sb;
                 // The auxiliary name goes to the engine in a 304-character buffer, which the
                 // engine may fill with the name of the file it writes.
-                axString.InitStr(auxFileName, 304, ref param.szAuxFileName, out sb);
+                axString.InitStr(auxFileName, Global.MaxPath, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9CopyItem(fileName, ref param);
             }
@@ -1884,7 +1884,7 @@ namespace MelsaRia.X9Lib
                 param.nBundle = bundle;
                 param.nItem = item;
                 StringBuilder sb;
-                axString.InitStr(auxFileName, 304, ref param.szAuxFileName, out sb);
+                axString.InitStr(auxFileName, Global.MaxPath, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9DeleteItem(fileName, ref param);
             }
@@ -2089,7 +2089,7 @@ namespace MelsaRia.X9Lib
                 StringBuilder sb;
                 // No AuxFileName argument here. An empty 304-character buffer is supplied, and the
                 // engine may fill it.
-                axString.InitStr(304, ref param.szAuxFileName, out sb);
+                axString.InitStr(Global.MaxPath, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9SelectItem937(fileName, ref param);
             }
@@ -2117,7 +2117,7 @@ namespace MelsaRia.X9Lib
                 param.nBundle = bundle;
                 param.nItem = item;
                 StringBuilder sb;
-                axString.InitStr(304, ref param.szAuxFileName, out sb);
+                axString.InitStr(Global.MaxPath, ref param.szAuxFileName, out sb);
                 LogX9Parameters(fileName, param);
                 result = (X9Result)oNative.ax9SelectItemCsv(fileName, ref param);
             }
@@ -2329,7 +2329,7 @@ namespace MelsaRia.X9Lib
                 }
                 param.szDestinationRouting = destinationRouting;
                 param.szCreatorRouting = creatorRouting;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 param.bFed = fed;
                 var conversions = new X9Conversions();
                 conversions.convertTiffToByte = X9ByteOrder.Intel;
@@ -2459,7 +2459,7 @@ namespace MelsaRia.X9Lib
                 param.szAuxFileName = auxFileName;
                 param.szCreatorRouting = creatorRouting;
                 param.szCreatorDate = creatorDate;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 param.nRecord = record;
                 param.nField = field;
                 param.nOccurrence = occurrence;
@@ -3175,7 +3175,7 @@ namespace MelsaRia.X9Lib
                 param.szAuxFileName = auxFileName;
                 param.szCreatorRouting = creatorRouting;
                 param.szCreatorDate = creatorDate;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 param.nOccurrence = occurrence;
                 var conversions = new X9Conversions();
                 LogX9Parameters(fileName, param);
@@ -3680,7 +3680,7 @@ namespace MelsaRia.X9Lib
                 param.szAuxFileName = auxFileName;
                 param.szCreatorRouting = creatorRouting;
                 param.szCreatorDate = creatorDate;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 var conversions = new X9Conversions();
                 LogX9Parameters(fileName, param);
                 LogX9Conversions(fileName, conversions);
@@ -3709,7 +3709,7 @@ namespace MelsaRia.X9Lib
                 param.szAuxFileName = auxFileName;
                 param.szCreatorRouting = creatorRouting;
                 param.szCreatorDate = creatorDate;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 param.nRecord = record;
                 param.nField = field;
                 param.nOccurrence = occurrence;
@@ -3749,7 +3749,7 @@ namespace MelsaRia.X9Lib
                 param.szAuxFileName = auxFileName;
                 param.szCreatorRouting = creatorRouting;
                 param.szCreatorDate = creatorDate;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 param.nOccurrence = occurrence;
                 var conversions = new X9Conversions();
                 LogX9Parameters(fileName, param);
@@ -3790,14 +3790,14 @@ namespace MelsaRia.X9Lib
                     return result;
                 }
                 StringBuilder auxSb;
-                axString.InitStr(304, ref param.szAuxFileName, out auxSb);
+                axString.InitStr(Global.MaxPath, ref param.szAuxFileName, out auxSb);
                 param.nDataLength = 1;
                 param.szCreatorRouting = creatorRouting;
                 param.szCreatorDate = creatorDate;
                 param.nCashLetter = cashLetter;
                 param.nBundle = bundle;
                 param.nItem = item;
-                param.arSequence = axConvert.StrToByteArray(sequence, 16);
+                param.arSequence = axConvert.StrToByteArray(sequence, Global.MaxSequence);
                 var conversions = new X9Conversions();
                 LogX9Parameters(fileName, param);
                 LogX9Conversions(fileName, conversions);
