@@ -32,7 +32,7 @@ namespace MelsaRia.X9Lib.Native
 
             // The name buffer is sized to 128 characters for the native call to fill. It is copied
             // back into the string whether or not the call succeeded.
-            axString.InitStr(128, ref name, out sbName);
+            axString.InitStr(Global.Max128, ref name, out sbName);
             if (this.Is64())
             {
                 i_ret = Ax9Lib64.ax9GetFileVersion(sbName, ref major1, ref major2, ref minor1, ref minor2);
@@ -66,7 +66,7 @@ namespace MelsaRia.X9Lib.Native
             // The native call reports this extra value, but it is not returned to the caller.
             int res = 0;
 
-            axString.InitStr(128, ref name, out sbName);
+            axString.InitStr(Global.Max128, ref name, out sbName);
             if (this.Is64())
             {
                 i_ret = Ax9Lib64.ax9GetAmplibFileVersionInfo(sbName, ref res, ref major1, ref major2, ref minor1, ref minor2);
@@ -380,14 +380,14 @@ namespace MelsaRia.X9Lib.Native
 
             // Eight 128-character buffers receive the header fields. All of them are copied back
             // after the call, whatever the return code.
-            axString.InitStr(128, ref testFileIndicator, out sbTestFileIndicator);
-            axString.InitStr(128, ref immediateDestinationRouting, out sbImmediateDestinationRouting);
-            axString.InitStr(128, ref immediateOriginRouting, out sbImmediateOriginRouting);
-            axString.InitStr(128, ref immediateDestinationName, out sbImmediateDestinationName);
-            axString.InitStr(128, ref immediateOriginName, out sbImmediateOriginName);
-            axString.InitStr(128, ref fileCreationDate, out sbFileCreationDate);
-            axString.InitStr(128, ref fileCreationTime, out sbFileCreationTime);
-            axString.InitStr(128, ref fileIdModifier, out sbFileIdModifier);
+            axString.InitStr(Global.Max128, ref testFileIndicator, out sbTestFileIndicator);
+            axString.InitStr(Global.Max128, ref immediateDestinationRouting, out sbImmediateDestinationRouting);
+            axString.InitStr(Global.Max128, ref immediateOriginRouting, out sbImmediateOriginRouting);
+            axString.InitStr(Global.Max128, ref immediateDestinationName, out sbImmediateDestinationName);
+            axString.InitStr(Global.Max128, ref immediateOriginName, out sbImmediateOriginName);
+            axString.InitStr(Global.Max128, ref fileCreationDate, out sbFileCreationDate);
+            axString.InitStr(Global.Max128, ref fileCreationTime, out sbFileCreationTime);
+            axString.InitStr(Global.Max128, ref fileIdModifier, out sbFileIdModifier);
             if (this.Is64())
             {
                 i_ret = Ax9Lib64.ax9HeaderInFile(ref param, fileName, sbTestFileIndicator, sbImmediateDestinationRouting, sbImmediateOriginRouting, sbImmediateDestinationName, sbImmediateOriginName, sbFileCreationDate, sbFileCreationTime, sbFileIdModifier);
@@ -1229,21 +1229,21 @@ namespace MelsaRia.X9Lib.Native
 
             // On-us and aux on-us are both inputs and outputs: their current text is copied into
             // the buffers, and the parsed result is copied back after the call.
-            axString.InitStr(onUs, 128, ref onUs, out sbOnUs);
+            axString.InitStr(onUs, Global.Max128, ref onUs, out sbOnUs);
             // The aux on-us buffer holds only 16 characters, while the other three hold 128.
-            axString.InitStr(auxOnUs, 16, ref auxOnUs, out sbAuxOnUs);
-            axString.InitStr(128, ref account, out sbAccount);
-            axString.InitStr(128, ref notAccount, out sbNotAccount);
+            axString.InitStr(auxOnUs, Global.MaxAuxOnUs, ref auxOnUs, out sbAuxOnUs);
+            axString.InitStr(Global.Max128, ref account, out sbAccount);
+            axString.InitStr(Global.Max128, ref notAccount, out sbNotAccount);
 
             if (this.Is64())
             {
                 // The capacities passed here (128, 16, 128, 128) must match the InitStr sizes
                 // above, or the native side may write past the end of a buffer.
-                i_ret = Ax9Lib64.ax9AccountParse(ref param, sbOnUs, 128, sbAuxOnUs, 16, sbAccount, 128, sbNotAccount, 128, ref accountType, 0);
+                i_ret = Ax9Lib64.ax9AccountParse(ref param, sbOnUs, Global.Max128, sbAuxOnUs, Global.MaxAuxOnUs, sbAccount, Global.Max128, sbNotAccount, Global.Max128, ref accountType, 0);
             }
             else
             {
-                i_ret = Ax9Lib32.ax9AccountParse(ref param, sbOnUs, 128, sbAuxOnUs, 16, sbAccount, 128, sbNotAccount, 128, ref accountType, 0);
+                i_ret = Ax9Lib32.ax9AccountParse(ref param, sbOnUs, Global.Max128, sbAuxOnUs, Global.MaxAuxOnUs, sbAccount, Global.Max128, sbNotAccount, Global.Max128, ref accountType, 0);
             }
             onUs = sbOnUs.ToString();
             auxOnUs = sbAuxOnUs.ToString();
