@@ -567,11 +567,11 @@ namespace MelsaRia.X9Lib
                 X9ExchangeParameters x9ExchangeParam = new X9ExchangeParameters();
                 clearX9ExchangeParameters(ref x9ExchangeParam);
 
-                StringBuilder sError;
-                X9Parameters2 helper;
+                StringBuilder sb;
+                X9Parameters2 param2;
                 // Start replaces ax9param through its out parameter, so the cleared struct above
                 // does not reach the native call.
-                x9r = Start(out ax9param, out helper, out sError);
+                x9r = Start(out ax9param, out param2, out sb);
                 if (x9r != X9Result.Success)
                 {
                     // Finish is still called when Start fails, so every path ends with Finish.
@@ -588,8 +588,8 @@ namespace MelsaRia.X9Lib
                 // flag is taken from m_nUsageMask.
                 nSetToughTIFFParameters(ref x9ExchangeParam);
                 DbgToughTIFFParamPrint(fileName, x9ExchangeParam);
-                LogX9Parameters(fileName, ax9param, helper);
-                x9r = (X9Result)oNative.ax9ExchangeReadyEx(fileName, ref ax9param, ref helper, ref x9ExchangeParam);
+                LogX9Parameters(fileName, ax9param, param2);
+                x9r = (X9Result)oNative.ax9ExchangeReadyEx(fileName, ref ax9param, ref param2, ref x9ExchangeParam);
 
                 // Read back from the structs the native call filled in. An exception thrown before
                 // or during the call leaves the zero and empty defaults.
