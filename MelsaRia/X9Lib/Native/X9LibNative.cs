@@ -64,17 +64,17 @@ namespace MelsaRia.X9Lib.Native
             name = "";
             StringBuilder sbName;
             // The native call reports this extra value, but it is not returned to the caller.
-            int res = 0;
+            int fileVersion = 0;
 
             axString.InitStr(Global.Max128, ref name, out sbName);
             if (this.Is64())
             {
-                i_ret = Ax9Lib64.ax9GetAmplibFileVersionInfo(sbName, ref res, ref major1, ref major2, ref minor1, ref minor2);
+                i_ret = Ax9Lib64.ax9GetAmplibFileVersionInfo(sbName, ref fileVersion, ref major1, ref major2, ref minor1, ref minor2);
 
             }
             else
             {
-                i_ret = Ax9Lib32.ax9GetAmplibFileVersionInfo(sbName, ref res, ref major1, ref major2, ref minor1, ref minor2);
+                i_ret = Ax9Lib32.ax9GetAmplibFileVersionInfo(sbName, ref fileVersion, ref major1, ref major2, ref minor1, ref minor2);
             }
             name = sbName.ToString();
             return (i_ret);
