@@ -9,7 +9,6 @@ Imports System.IO
 Imports System.Math
 
 Imports MelsaRia.X9Lib
-Imports MelsaRia.X9Globals
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form

@@ -4,7 +4,6 @@ Imports System.Text
 Imports System.Windows.Forms
 
 
-Imports ibex20
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form

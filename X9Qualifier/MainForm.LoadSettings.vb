@@ -2,8 +2,6 @@ Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.ControlChars
 Imports System
-Imports LicenseManagement
-Imports x9Core.X9Globals
 
 Partial Public Class MainForm
 	Inherits System.Windows.Forms.Form

@@ -1,8 +1,6 @@
 Imports System.IO
 Imports MelsaRia.X9Lib
-Imports MelsaRia.X9Codes
 Imports MelsaRia.Licensing
-Imports MelsaRia.Utilities
 Imports System
 Imports System.Runtime.InteropServices
 

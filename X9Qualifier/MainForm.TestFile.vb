@@ -3,8 +3,6 @@ Option Explicit On
 
 Imports MelsaRia.X9Lib
 Imports System.IO
-Imports Ibex2017.Tiff
-Imports Ibex2017.CSharpMethods
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form

@@ -1,8 +1,5 @@
 Imports MelsaRia.X9Lib
-Imports MelsaRia.Ax9LibNet
 Imports System.IO
-Imports Microsoft.Office.Interop
-Imports Ax9LibNet.AxAx9LibNet
 
 Partial Public Class MainForm
 

@@ -1,10 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Drawing.Printing
-Imports Microsoft.Win32
-Imports Ax9LibNet.X9Namespace
-Imports X9Qualifier.My.Resources
-Imports x9Core
-
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 

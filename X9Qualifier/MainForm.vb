@@ -1,6 +1,4 @@
-Imports MelsaRia.X9Lib.X9Constants
 Imports System.io
-Imports MelsaRia.x9Ibex20
 Imports System.Runtime.InteropServices
 
 Partial Public Class MainForm
