@@ -13,7 +13,6 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub MenuViewICLFormat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewICLFormat.Click
         Dim strcmd As String
-        Dim strParams As String
         Dim strMsg As String
         Dim strAnalysis As String
         Dim nRet As Integer
@@ -90,23 +89,17 @@ Partial Public Class MainForm
         Dim strMsg As String
         Dim nSizeFileMode As Int32
         Dim nSizeFiledata As Int32
-        Dim nRetCode As Int32
         Dim straResultMessage As String
         Dim strResultTitle As String
         Dim nx9Encoding As Integer
         Dim nx9ByteOrder As Integer
-        Dim strAnNSI As String
-        Dim bOKtoResume As Boolean
         Dim straResultsDir As String
         Dim straWorkingDir As String
         Dim straMICRResultsFile As String
-        Dim strReport As String
         Dim strPickFile As String
         Dim bByteOrderIsMotorola As Boolean
         Dim nLenBadCharReport As Integer
         Dim strBadCharReport As String
-        Dim nConvert As Integer
-        Dim nRepair As Integer
         ' Combo indexes are zero-based and the library codes start at 1, e.g. index 0 gives code
         ' 1. No selection (-1) gives 0.
         nx9Encoding = C_Encoding.SelectedIndex + 1
@@ -404,7 +397,6 @@ Partial Public Class MainForm
     ''' Correct Bad Characters keyword. Left clicks do nothing here.
     ''' </summary>
     Private Sub CorrectorGoBadChar_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CorrectorGoBadChar.MouseDown
-        Dim nRet As Integer
         Dim strTitle As String
         Dim chmHelp As New System.Windows.Forms.HelpProvider
         Dim strPath As String
@@ -426,7 +418,6 @@ Partial Public Class MainForm
     ''' Same right-click help as above, opened at the Correct MICR keyword.
     ''' </summary>
     Private Sub CorrectMICR_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CorrectorMicrGo.MouseDown
-        Dim nRet As Integer
         Dim strTitle As String
         Dim chmHelp As New System.Windows.Forms.HelpProvider
         Dim strPath As String

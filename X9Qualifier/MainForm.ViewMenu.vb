@@ -10,7 +10,6 @@ Partial Public Class MainForm
         Dim jCount As Integer
         Dim strExt As String
         Dim shellViewdest As String
-        Dim lx9regconst As Integer
         Dim strShellText As String
         ' Tabs are matched by their Name property, so renaming a tab page in the designer stops it
         ' from matching here.
@@ -101,7 +100,6 @@ Partial Public Class MainForm
     Private Sub MenuViewDestDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim jCount As Integer
         Dim shellViewdest As String
-        Dim lx9regconst As Integer
 
         ' The guards run in order, and each stops with its own message. The deleted items file is
         ' separate from T_CorrectorDest, which is only checked for being non-empty.
@@ -149,7 +147,6 @@ Partial Public Class MainForm
         Dim jCount As Integer
         Dim strExt As String
         Dim shellViewsuspect As String
-        Dim lx9regconst As Integer
         Dim displayX9 As String
 
         ' This starts empty so the extension tests below see "" rather than Nothing when no source
@@ -246,7 +243,6 @@ Partial Public Class MainForm
         Dim jCount As Integer
         Dim strExt As String
         Dim shellViewxml As String
-        Dim lx9regconst As Integer
         Dim strXmlFile As String
         Dim strXSLfile As String
         Dim strOriginalXSL As String = ""
@@ -304,12 +300,10 @@ Partial Public Class MainForm
     Private Sub MenuViewReportXML_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewReportXML.Click
         Dim jCount As Integer
         Dim shellViewxml As String
-        Dim lx9regconst As Integer
         Dim shellText As String
         Dim strXmlFile As String
         Dim strXSLfile As String
         Dim strOriginalXSL As String
-        Dim strOriginalFile As String
 
         If g_nActiveLicenseFlag = 0 Then
             Call DemoOnlyMessage("View XML Report")
@@ -362,7 +356,6 @@ Partial Public Class MainForm
     Private Sub MenuViewReportPDF_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewReportPDF.Click
         Dim jCount As Integer
         Dim shellViewpdf As String
-        Dim lx9regconst As Integer
         Dim shellText As String
         Dim strpdfFile As String
         Dim strXmlFile As String
@@ -438,7 +431,6 @@ Partial Public Class MainForm
     Private Sub MenuViewPickList_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewPickList.Click
         Dim jCount As Integer
         Dim shellViewlist As String
-        Dim lx9regconst As Integer
         Dim shellText As String
         Dim pickFile As String
 
@@ -487,15 +479,10 @@ Partial Public Class MainForm
     Private Sub MenuViewLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewLog.Click
         Dim jCount As Integer
         Dim shellViewlog As String
-        Dim lx9regconst As Integer
         Dim shellText As String
         Dim strWorking As String
-        Dim strResults As String
-        Dim strDest As String
         Dim strFilename As String
         Dim strSuspect As String
-        Dim strPick As String
-        Dim strfpos As Integer
 
         If g_nActiveLicenseFlag = 0 Then
             Call DemoOnlyMessage("View Log")
@@ -547,15 +534,10 @@ Partial Public Class MainForm
     Private Sub MenuViewSummary_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewSummary.Click
         Dim jCount As Integer
         Dim shellViewsum As String
-        Dim lx9regconst As Integer
         Dim shellText As String
         Dim strWorking As String
-        Dim strResults As String
-        Dim strDest As String
         Dim strFilename As String
         Dim strSuspect As String
-        Dim strPick As String
-        Dim strfpos As Integer
 
         If g_nActiveLicenseFlag = 0 Then
             Call DemoOnlyMessage("View Summary")
@@ -609,15 +591,10 @@ Partial Public Class MainForm
     Private Sub ViewAnalysis(ByVal strFile As String)
         Dim jCount As Integer
         Dim shellViewsum As String
-        Dim lx9regconst As Integer
         Dim shellText As String
         Dim strWorking As String
-        Dim strResults As String
-        Dim strDest As String
         Dim strFilename As String
         Dim strSuspect As String
-        Dim strPick As String
-        Dim strfpos As Integer
 
         If g_nActiveLicenseFlag = 0 Then
             Call DemoOnlyMessage("View Analysis")

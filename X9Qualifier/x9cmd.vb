@@ -32,7 +32,6 @@ Public Class x9cmd
         ' fit.
         Dim CommandArray(MAXCOMMANDLINEARGS) As String
         Dim argskip As Integer
-        Dim argdone As Integer
 
         Dim bValid As Boolean = True
         Dim s As Integer = 0
