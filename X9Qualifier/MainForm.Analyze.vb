@@ -49,7 +49,7 @@ Partial Public Class MainForm
         End If
         ' CheckForActivity returned 0 above, so the busy marker is cleared before this operation
         ' sets its own.
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
 
         If Me.T_SourceConvertToUCD.Text.Length = 0 Then
             MessageBox.Show("A source file has not been selected.", "Analyze Source")
@@ -178,7 +178,7 @@ Partial Public Class MainForm
 
             nConverted = 0
             ' From here on, no exit bypasses the reset to 0 below.
-            g_nActiveOperation = 4
+            g_nActiveOperation = ACT_ANALYSIS
 
             If (g_nUCDAnalysis_UseCommandLine = 0) Then
                 strLogFile = "Accessing X9 Viewer Assembly directly using the following command string: "
@@ -274,7 +274,7 @@ Partial Public Class MainForm
 
 
             ' The busy marker is cleared before any result message is shown.
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
             If (nConverted = 4) Then
                 MessageBox.Show("The X9 Viewer/Format Analyzer application was not available.", "Analyze Source", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
@@ -303,7 +303,7 @@ Partial Public Class MainForm
                 nErrorCount = nGetAnalysisFileErrorCount(strWorkingLog)
                 ' 1 records that the last result came from the source file. The destination
                 ' handler records 2.
-                g_nActiveAnalysisResult = 1
+                g_nActiveAnalysisResult = ACTIVE_ANALYSIS_SOURCE
                 If nErrorCount = 0 Then
                     MsgBox("Pass - no errors or non-conforming items were found in the ICL file.", , "Analyze Source")
                 Else
@@ -320,7 +320,7 @@ Partial Public Class MainForm
                 End If
 
             End If
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
         End If
 
     End Sub
@@ -361,7 +361,7 @@ Partial Public Class MainForm
         If nResult > 0 Then
             Exit Sub
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
 
         If Me.T_DestinationConvertToUCD.Text.Length = 0 Then
             MessageBox.Show("A destination file has not been selected.", "Analyze Destination")
@@ -468,7 +468,7 @@ Partial Public Class MainForm
 
             strArgString = strArgs
             nConverted = 0
-            g_nActiveOperation = 4
+            g_nActiveOperation = ACT_ANALYSIS
 
             If (g_nUCDAnalysis_UseCommandLine = 0) Then
 
@@ -536,7 +536,7 @@ Partial Public Class MainForm
                 End Try
             End If
 
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
             If (nConverted = 4) Then
                 MessageBox.Show("The X9 Viewer/Format Analyzer application was not available.", "Analyze Destination", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
@@ -560,7 +560,7 @@ Partial Public Class MainForm
             If System.IO.File.Exists(strWorkingLog) Then
 
                 nErrorCount = nGetAnalysisFileErrorCount(strWorkingLog)
-                g_nActiveAnalysisResult = 2
+                g_nActiveAnalysisResult = ACTIVE_ANALYSIS_DEST
                 If nErrorCount = 0 Then
                     MsgBox("Pass - no errors or non-conforming items were found in the ICL file.", , "Analyze Destination")
                 Else
@@ -582,7 +582,7 @@ Partial Public Class MainForm
                 Exit Sub
             End If
 
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
         End If
 
     End Sub

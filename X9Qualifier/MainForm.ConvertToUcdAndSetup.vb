@@ -47,9 +47,9 @@ Partial Public Class MainForm
             Return
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = X9ProgressStatus.Go
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveQualifierResult = 0
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0
@@ -153,7 +153,7 @@ Partial Public Class MainForm
         CorrectorGoBadChar.Enabled = False
 
         ' 3 marks a conversion as running. It returns to 0 at the end of this method.
-        g_nActiveOperation = 3
+        g_nActiveOperation = ACT_CONVERT
 
         ' If setting the destination throws, an empty destination is set and the conversion still
         ' runs.
@@ -233,7 +233,7 @@ Partial Public Class MainForm
         ' The conversion becomes the latest result and all other result flags are cleared,
         ' whatever nResult was.
         g_nActiveConversionResult = 1
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nLastNonConformingCount = 0
         g_nActiveQualifierResult = 0
         g_nActiveCorrectTIFFResult = 0
@@ -274,7 +274,7 @@ Partial Public Class MainForm
                 MessageBox.Show("There was a problem creating the summary file.", "Convert To UCD")
             End Try
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
 
     Private Sub SourceConvertToUCD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B_SourceConvertToUCD.Click
@@ -301,7 +301,7 @@ Partial Public Class MainForm
 
         ' Result flags and status are cleared even when the dialog is cancelled.
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0
         g_nActiveAnalysisResult = 0

@@ -93,7 +93,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = X9ProgressStatus.Go
 
         ' Both names must be filled in. Otherwise the Else branch explains which one is missing
@@ -207,7 +207,7 @@ Partial Public Class MainForm
             CorrectorGoAll.Enabled = False
             CorrectorGoBadChar.Enabled = False
             ' This stays 2 while the run is in progress and is reset to 0 on every normal exit.
-            g_nActiveOperation = 2
+            g_nActiveOperation = ACT_CORRECT
             ' A not-correctable list is only built when a pick file exists and the last qualifier
             ' run found non-conforming items.
             If (VBG.g_PickFile <> "" And g_nLastNonConformingCount <> 0) Then
@@ -251,11 +251,11 @@ Partial Public Class MainForm
                         nFileCorrectableResult = 0
                     ElseIf (nVBReturnValue = MsgBoxResult.Cancel) Then
                         Me.Cursor = Cursors.Default
-                        g_nActiveCorrectorResult = 0
+                        g_nActiveCorrectorResult = CORRECT_NONE
                         T_QualifierStatus.Text = "Correct All operation canceled"
                         T_QualifierStatus.BackColor = Drawing.Color.White
                         T_QualifierStatus.ForeColor = Drawing.Color.Black
-                        g_nActiveOperation = 0
+                        g_nActiveOperation = ACT_NONE
                         CorrectorGo.Enabled = True
                         CorrectorGoAll.Enabled = True
                         QualifierGo.Enabled = True
@@ -304,7 +304,7 @@ Partial Public Class MainForm
                     g_nActiveCorrectTIFFResult = 0
                 Else
                     g_strCorrectorDeletedItemFilename = ""
-                    g_nActiveCorrectorResult = 0
+                    g_nActiveCorrectorResult = CORRECT_NONE
                     g_nActiveQualifierResult = 0
                     g_nActiveCorrectTIFFResult = 0
                 End If
@@ -326,7 +326,7 @@ Partial Public Class MainForm
                     Me.Cursor = Cursors.Default
                     T_QualifierStatus.Text = strMessage
                     MessageBox.Show("The Correct All operation experienced the following AX9Lib problem: " + strMessage, "X9.37 Correct All Failed", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    g_nActiveOperation = 0
+                    g_nActiveOperation = ACT_NONE
                     CorrectorGo.Enabled = True
                     CorrectorGoAll.Enabled = True
                     QualifierGo.Enabled = True
@@ -465,13 +465,13 @@ Partial Public Class MainForm
             ' requires again.
             If (g_nActiveLicenseFlag > 0) Then
                 'need to set a flag that allows the Analysis, Reports, Summaries to work.
-                g_nActiveCorrectorResult = 2
+                g_nActiveCorrectorResult = CORRECT_ALL
                 g_nLastNonConformingCount = 1
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
                 Call CopyResultsFiles()
             Else
-                g_nActiveCorrectorResult = 0
+                g_nActiveCorrectorResult = CORRECT_NONE
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
             End If
@@ -513,14 +513,14 @@ Partial Public Class MainForm
             ElseIf (T_CorrectorDest.Text.Length = 0) Then
                 MessageBox.Show("The destination filename has not been selected", "X9.37 Correct All")
             End If
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             T_QualifierStatus.Text = ""
             T_QualifierStatus.BackColor = System.Drawing.Color.White
             T_QualifierStatus.ForeColor = System.Drawing.Color.Black
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
 
     ''' <summary>

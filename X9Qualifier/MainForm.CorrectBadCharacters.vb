@@ -26,7 +26,7 @@ Partial Public Class MainForm
             If g_nActiveAnalysisResult = 0 Then
                 MessageBox.Show("There is no recent ICL format analysis to view.", "View Analysis")
             Else
-                If g_nActiveAnalysisResult = 1 Then
+                If g_nActiveAnalysisResult = ACTIVE_ANALYSIS_SOURCE Then
                     strAnalysis = "sourceanalysis.log"
                 Else
                     strAnalysis = "destanalysis.log"
@@ -58,16 +58,16 @@ Partial Public Class MainForm
     Private Function CheckForActivity(ByVal strTitle As String) As Integer
         Dim strMsg As String
         strMsg = ""
-        If g_nActiveOperation = 0 Then Return (0)
-        If (g_nActiveOperation = 1) Then
+        If g_nActiveOperation = ACT_NONE Then Return (0)
+        If (g_nActiveOperation = ACT_QUALIFY) Then
             strMsg = "There is already a qualify operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 2) Then
+        ElseIf (g_nActiveOperation = ACT_CORRECT) Then
             strMsg = "There is already a correction operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 5) Then
+        ElseIf (g_nActiveOperation = ACT_CORRECTMICR) Then
             strMsg = "There is already a MICR correction operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 3) Then
+        ElseIf (g_nActiveOperation = ACT_CONVERT) Then
             strMsg = "There is already a conversion operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 4) Then
+        ElseIf (g_nActiveOperation = ACT_ANALYSIS) Then
             strMsg = "There is already an analysis operation in progress. Please cancel or wait for the operation to complete."
         Else
             strMsg = "There is already an operation in progress. Please cancel or wait for the operation to complete."
@@ -124,7 +124,7 @@ Partial Public Class MainForm
         If CheckForActivity("X9.37 Correct Bad Characters") > 0 Then Exit Sub
         ' Set status values to overall result (i.e. good flag and empty message) 
         ' and clear the operation status
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         ' The status box and library progress are reset before any check, so a rejected request
         ' leaves a blank status.
         x9qobj.ProgressStatus = X9ProgressStatus.Go
@@ -250,7 +250,7 @@ Partial Public Class MainForm
             ' Following g_nActiveOperation flag gets set in ComboByteOrder_SelectedIndexChanged when
             ' it is tripped by the display of the status message, so we set here to our current operation
             ' so the conflict check will work as expected (i.e. reject running two qualify concurrently
-            g_nActiveOperation = 2
+            g_nActiveOperation = ACT_CORRECT
             If (VBG.g_ax9resultsDir.Length = 0) Then
                 If (VBG.g_ax9workingDir.Length = 0) Then
                     straResultsDir = System.IO.Path.GetDirectoryName(Me.T_Filename.Text) + "\Images"
@@ -382,7 +382,7 @@ Partial Public Class MainForm
             End If
             ' Clearing the qualifier result means the next correction attempt asks for Test File
             ' to be run first.
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             Me.T_QualifierStatus.Text = ""
@@ -390,7 +390,7 @@ Partial Public Class MainForm
             Me.T_QualifierStatus.ForeColor = System.Drawing.Color.Black
         End If
         ' Reset the operation flag in progress to invite new activity
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
     ''' <summary>
     ''' On right-click, when help is enabled, opens X9QHelp.chm from the startup folder at the

@@ -65,7 +65,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = X9Lib.X9ProgressStatus.Go
         ' An empty source or destination also clears every result flag and the status box. Any
         ' later correction then needs a new qualifier run.
@@ -75,7 +75,7 @@ Partial Public Class MainForm
             ElseIf (T_CorrectMicrDest.Text.Length = 0) Then
                 MessageBox.Show("The destination filename has not been selected", "X9.37 Correct MICR")
             End If
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
@@ -260,7 +260,7 @@ Partial Public Class MainForm
         CorrectorGoBadChar.Enabled = False
 
         ' The active operation is nonzero for the length of the run and reset to 0 at the end.
-        g_nActiveOperation = 5
+        g_nActiveOperation = ACT_CORRECTMICR
         g_nLastNonConformingCount = 0
         nErrorloopcount = 0
         x9qobj.RepairImages = False
@@ -375,7 +375,7 @@ Partial Public Class MainForm
             g_nActiveAnalysisResult = 0
             Call CopyResultsFiles()
         Else
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
@@ -414,7 +414,7 @@ Partial Public Class MainForm
             My.Computer.FileSystem.DeleteFile(a2u)
             My.Computer.FileSystem.DeleteDirectory(strDetailFile, FileIO.DeleteDirectoryOption.DeleteAllContents)
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
 
 

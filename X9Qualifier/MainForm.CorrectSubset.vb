@@ -62,7 +62,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = MelsaRia.X9Lib.X9ProgressStatus.Go
 
         If (T_Filename.Text.Length > 0 And T_CorrectorDest.Text.Length > 0) Then
@@ -181,7 +181,7 @@ Partial Public Class MainForm
             QualifierGo.Enabled = False
             CorrectorGoAll.Enabled = False
             CorrectorGoBadChar.Enabled = False
-            g_nActiveOperation = 2
+            g_nActiveOperation = ACT_CORRECT
             Dim x9qobja As IntPtr
             ' The non-correctable check runs only when a pick file is set and the last test
             ' recorded non-conforming items.
@@ -212,7 +212,7 @@ Partial Public Class MainForm
                     x9qobj.GetMessage(nResponse, strResult)
                     T_QualifierStatus.Text = strResult
                     MessageBox.Show("The Correct Subset operation experienced the following AX9Lib problem: " & strResult, "X9.37 Correct Subset Failed", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    g_nActiveOperation = 0
+                    g_nActiveOperation = ACT_NONE
                     CorrectorGo.Enabled = True
                     QualifierGo.Enabled = True
                     CorrectorGoAll.Enabled = True
@@ -238,11 +238,11 @@ Partial Public Class MainForm
                       "the output file?", MsgBoxStyle.OkCancel, "X9.37 Correct Subset")
                     If (nResponse = 2) Then
                         Cursor = Cursors.Default
-                        g_nActiveCorrectorResult = 0
+                        g_nActiveCorrectorResult = CORRECT_NONE
                         T_QualifierStatus.Text = "Correct Subset operation canceled"
                         T_QualifierStatus.BackColor = Color.White
                         T_QualifierStatus.ForeColor = Color.Black
-                        g_nActiveOperation = 0
+                        g_nActiveOperation = ACT_NONE
                         CorrectorGo.Enabled = True
                         QualifierGo.Enabled = True
                         CorrectorGoAll.Enabled = True
@@ -254,11 +254,11 @@ Partial Public Class MainForm
                 Else
                     nResponse = MsgBox("The input X9.37 file has non-correctable items. Correction not allowed.", MsgBoxStyle.OkOnly, "X9.37 Correct Subset")
                     Cursor = Cursors.Default
-                    g_nActiveCorrectorResult = 0
+                    g_nActiveCorrectorResult = CORRECT_NONE
                     T_QualifierStatus.Text = "Correct Subset operation canceled"
                     T_QualifierStatus.BackColor = Color.White
                     T_QualifierStatus.ForeColor = Color.Black
-                    g_nActiveOperation = 0
+                    g_nActiveOperation = ACT_NONE
                     CorrectorGo.Enabled = True
                     QualifierGo.Enabled = True
                     CorrectorGoAll.Enabled = True
@@ -422,14 +422,14 @@ Partial Public Class MainForm
             ' correction needs a fresh Test File. Results files are copied only with an active
             ' licence.
             If (g_nActiveLicenseFlag > 0) Then
-                g_nActiveCorrectorResult = 1
+                g_nActiveCorrectorResult = CORRECT_SUBSET
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
                 g_nActiveConversionResult = 0
                 g_nActiveAnalysisResult = 0
                 CopyResultsFiles()
             Else
-                g_nActiveCorrectorResult = 0
+                g_nActiveCorrectorResult = CORRECT_NONE
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
                 g_nActiveConversionResult = 0
@@ -476,7 +476,7 @@ Partial Public Class MainForm
             ElseIf (T_CorrectorDest.Text.Length = 0) Then
                 MessageBox.Show("The destination filename has not been selected", "X9.37 Correct Subset")
             End If
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
@@ -486,7 +486,7 @@ Partial Public Class MainForm
             T_QualifierStatus.ForeColor = Color.Black
         End If
         ' Reached on every path that does not exit early, clearing the active-operation marker.
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
 
     End Sub
 End Class

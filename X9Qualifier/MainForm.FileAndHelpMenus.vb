@@ -396,7 +396,7 @@ Partial Public Class MainForm
         ' c said result code is 0 for running
         ' correctresults is 0 for the next step (2nd pass)
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         T_QualifierStatus.Text = ""
         T_QualifierStatus.BackColor = Color.White
@@ -634,7 +634,7 @@ Partial Public Class MainForm
         ' c said result code is 0 for running
         ' correctresults is 0 for the next step (2nd pass)
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         T_QualifierStatus.Text = ""
         T_QualifierStatus.BackColor = Color.White

@@ -42,7 +42,7 @@ Partial Public Class MainForm
         Me.T_QualifierStatus.ForeColor = Color.Black          '  Change color of the status box to black
         ' Every load resets all five active result codes to 0. Reloading settings therefore
         ' discards the outcome of any earlier run held in these globals.
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveQualifierResult = 0
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0

@@ -38,10 +38,10 @@ Partial Public Class MainForm
         XMLPDF = New XMLtoPDF(VBG)
 
         g_nSaveINIFlag = 0
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         g_nAbortApplication = 0
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0
         g_nActiveAnalysisResult = 0
@@ -425,23 +425,23 @@ Partial Public Class MainForm
         Dim nReturnCode As Int32 = 0
 
 
-        If g_nActiveOperation <> 0 Then
-            If g_nActiveOperation = 1 Then
+        If g_nActiveOperation <> ACT_NONE Then
+            If g_nActiveOperation = ACT_QUALIFY Then
                 nReturnCode = MessageBox.Show("There is a qualify operation in progress. " & _
                                               "Use Cancel Current Operation under the File menu and then try again.", "X9 Qualifer Exit", _
                                               MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Question)
                 Exit Sub
-            ElseIf g_nActiveOperation = 2 Then
+            ElseIf g_nActiveOperation = ACT_CORRECT Then
                 nReturnCode = MessageBox.Show("There is a correction operation in progress. " & _
                                               "Use Cancel Current Operation under the File menu and then try again.", "X9 Qualifer Exit", _
                                               MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Question)
                 Exit Sub
-            ElseIf g_nActiveOperation = 3 Then
+            ElseIf g_nActiveOperation = ACT_CONVERT Then
                 nReturnCode = MessageBox.Show("There is a conversion operation in progress. " & _
                                               "Use Cancel Current Operation under the File menu and then try again.", "X9 Qualifer Exit", _
                                               MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Question)
                 Exit Sub
-            ElseIf g_nActiveOperation = 4 Then
+            ElseIf g_nActiveOperation = ACT_ANALYSIS Then
                 nReturnCode = MessageBox.Show("There is an analysis operation in progress. " & _
                                               "Use Cancel Current Operation under the File menu and then try again.", "X9 Qualifer Exit", _
                                               MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Question)

@@ -98,14 +98,14 @@ Partial Public Class MainForm
 
             MessageBox.Show("An input file has not been selected", "X9.37 QA Test")
             g_nActiveQualifierResult = 0
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
             g_nActiveAnalysisResult = 0
             Me.T_QualifierStatus.Text = ""
             Me.T_QualifierStatus.BackColor = System.Drawing.Color.White
             Me.T_QualifierStatus.ForeColor = System.Drawing.Color.Black
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
             Exit Sub
         End If
 
@@ -121,7 +121,7 @@ Partial Public Class MainForm
 
         ' The operation flag and progress status are cleared before the run; the flag is set to 1
         ' just before the library call and cleared again at the end.
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = CType(0, X9ProgressStatus)
 
 
@@ -552,7 +552,7 @@ Partial Public Class MainForm
         CorrectorGoBadChar.Enabled = False
 
         'show the QA test in process
-        g_nActiveOperation = 1
+        g_nActiveOperation = ACT_QUALIFY
 
         ' this is designed to work a bit like C++ in that progress can translate to the progress bar immediately
         Dim hInstance As System.IntPtr = System.Runtime.InteropServices.Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
@@ -788,14 +788,14 @@ Partial Public Class MainForm
 
         ' only uses report values is we successfully ran all of the tests
         If (g_nActiveLicenseFlag > 0) Then
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 1
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
             g_nActiveAnalysisResult = 0
             CopyResultsFiles()
         Else
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
@@ -835,6 +835,6 @@ Partial Public Class MainForm
             End Try
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
 End Class

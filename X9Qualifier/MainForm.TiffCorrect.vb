@@ -50,7 +50,7 @@ Partial Public Class MainForm
 
         ' This is cleared only once CheckForActivity reports nothing running, so an operation
         ' already in progress is not reset here.
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         ' Clear the Qualifier progress bar:
         CType(x9qobj, IX9Lib).ProgressStatus = CType(0, X9ProgressStatus)
 
@@ -66,9 +66,9 @@ Partial Public Class MainForm
             T_QualifierStatus.Text = ""
             T_QualifierStatus.BackColor = Color.White
             T_QualifierStatus.ForeColor = Color.Black
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
             TIFFCorrectFiles.Enabled = True
             Exit Sub
         End If
@@ -173,7 +173,7 @@ Partial Public Class MainForm
         ' Operation 3 marks this run as active. The button stays disabled until the end, so the
         ' DoEvents calls in the loop cannot start a second run. Setting g_nTIFFCorrectDirEnable to
         ' 0 during a folder run ends the loop with -2.
-        g_nActiveOperation = 3
+        g_nActiveOperation = ACT_CONVERT
         TIFFCorrectFiles.Enabled = False
         g_nTIFFCorrectDirEnable = 1
         ' A source base of "*" or an extension of ".*" selects the folder branch. There, only the
@@ -341,9 +341,9 @@ Partial Public Class MainForm
         ' Result flag 1 lets the view methods run. It is also set after failures and stops, so
         ' viewing depends on the files on disk, not on success.
         g_nActiveCorrectTIFFResult = 1
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveQualifierResult = 0
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         TIFFCorrectFiles.Enabled = True
 
     End Sub
@@ -422,7 +422,7 @@ Partial Public Class MainForm
         ' g_nActiveCorrectTIFFResult, so the view methods stay enabled. Picking a destination
         ' clears that flag as well.
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         ' Make sure the foreground color is black
         T_QualifierStatus.Text = ""
         T_QualifierStatus.BackColor = Color.White
@@ -485,7 +485,7 @@ Partial Public Class MainForm
         End If
 
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0
         g_nActiveAnalysisResult = 0

@@ -108,7 +108,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If g_nActiveCorrectorResult = 0 Then
+        If g_nActiveCorrectorResult = CORRECT_NONE Then
             MessageBox.Show("The Correct File operation is not current or has not been run.", "View X9.37 Deleted Items")
             Exit Sub
         End If
@@ -257,7 +257,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = 0 Then
+        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = CORRECT_NONE Then
             MessageBox.Show("There is no recent report file to view.", "View XML Report")
             Exit Sub
         End If
@@ -311,7 +311,7 @@ Partial Public Class MainForm
         End If
 
         ' At least one of the qualifier or corrector results must be nonzero.
-        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = 0 Then
+        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = CORRECT_NONE Then
             MessageBox.Show("There is no recent report file to view.", "View XML Report")
             Exit Sub
         End If
@@ -368,7 +368,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = 0 Then
+        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = CORRECT_NONE Then
             MessageBox.Show("There is no recent report file to view.", "View PDF Report")
             Exit Sub
         End If
@@ -446,7 +446,7 @@ Partial Public Class MainForm
 
         ' The pick list is allowed when the qualifier result is nonzero or the corrector result is
         ' exactly 2. Other nonzero corrector results are rejected.
-        If g_nActiveQualifierResult = 0 And Not g_nActiveCorrectorResult = 2 Then
+        If g_nActiveQualifierResult = 0 And Not g_nActiveCorrectorResult = CORRECT_ALL Then
             MessageBox.Show("There is no pick list file to view.", "View Pick List")
             Exit Sub
         End If
@@ -494,7 +494,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = 0 Then
+        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = CORRECT_NONE Then
             MessageBox.Show("There is no recent log file to view.", "View Log")
             Exit Sub
         End If
@@ -549,7 +549,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = 0 Then
+        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = CORRECT_NONE Then
             MessageBox.Show("There is no recent summary file to view.", "View Summary")
             Exit Sub
         End If
@@ -606,7 +606,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = 0 Then
+        If g_nActiveQualifierResult = 0 And g_nActiveCorrectorResult = CORRECT_NONE Then
             MessageBox.Show("There is no recent analysis file to view.", "View Analysis")
             Exit Sub
         End If
