@@ -84,29 +84,29 @@ Partial Public Class MainForm
         End If
 
         ' SelectedIndex is -1 with nothing selected, which gives 0 and falls through to "ucd". The
-        ' order of the combo items must match this chain, and the constants used for 10 and 11
-        ' mean the 10th and 11th items.
+        ' order of the combo items must match this chain, where each constant stands for the item
+        ' at that position (UCD187 is the 1st, Wells_Fargo_936 the 11th).
         nSource0Type = C_AnalyzerICLFormat.SelectedIndex() + 1
 
-        If nSource0Type = 1 Then
+        If nSource0Type = MainForm.UCD187 Then
             strCodeString = "ucd"
-        ElseIf nSource0Type = 2 Then
+        ElseIf nSource0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nSource0Type = 3 Then
+        ElseIf nSource0Type = MainForm.UCDViewPointe Then
             strCodeString = "vpt"
-        ElseIf nSource0Type = 4 Then
+        ElseIf nSource0Type = MainForm.UCDEndpoint Then
             strCodeString = "ept"
-        ElseIf nSource0Type = 5 Then
+        ElseIf nSource0Type = MainForm.UCDSVPCO Then
             strCodeString = "svpco"
-        ElseIf nSource0Type = 2 Then
+        ElseIf nSource0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nSource0Type = 6 Then
+        ElseIf nSource0Type = MainForm.DSTU_X937_2003 Then
             strCodeString = "937"
-        ElseIf nSource0Type = 7 Then
+        ElseIf nSource0Type = MainForm.Wachovia_DSTU_X937with61 Then
             strCodeString = "937w61"
-        ElseIf nSource0Type = 8 Then
+        ElseIf nSource0Type = MainForm.Wachovia_DSTU_X937without61 Then
             strCodeString = "937w"
-        ElseIf nSource0Type = 9 Then
+        ElseIf nSource0Type = MainForm.X9_100_180_2006 Then
             strCodeString = "180"
         ElseIf nSource0Type = MainForm.Canadian_X9_100_180_2006 Then
             strCodeString = "cdn"
@@ -392,25 +392,25 @@ Partial Public Class MainForm
 
         nDest0Type = C_AnalyzerICLFormat.SelectedIndex() + 1
 
-        If nDest0Type = 1 Then
+        If nDest0Type = MainForm.UCD187 Then
             strCodeString = "ucd"
-        ElseIf nDest0Type = 2 Then
+        ElseIf nDest0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nDest0Type = 3 Then
+        ElseIf nDest0Type = MainForm.UCDViewPointe Then
             strCodeString = "vpt"
-        ElseIf nDest0Type = 4 Then
+        ElseIf nDest0Type = MainForm.UCDEndpoint Then
             strCodeString = "ept"
-        ElseIf nDest0Type = 5 Then
+        ElseIf nDest0Type = MainForm.UCDSVPCO Then
             strCodeString = "svpco"
-        ElseIf nDest0Type = 2 Then
+        ElseIf nDest0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nDest0Type = 6 Then
+        ElseIf nDest0Type = MainForm.DSTU_X937_2003 Then
             strCodeString = "937"
-        ElseIf nDest0Type = 7 Then
+        ElseIf nDest0Type = MainForm.Wachovia_DSTU_X937with61 Then
             strCodeString = "937w61"
-        ElseIf nDest0Type = 8 Then
+        ElseIf nDest0Type = MainForm.Wachovia_DSTU_X937without61 Then
             strCodeString = "937w"
-        ElseIf nDest0Type = 9 Then
+        ElseIf nDest0Type = MainForm.X9_100_180_2006 Then
             strCodeString = "180"
         ElseIf nDest0Type = MainForm.Canadian_X9_100_180_2006 Then
             strCodeString = "cdn"
