@@ -285,13 +285,13 @@ Partial Public Class MainForm
         '
         Me.TextBox19.Location = New System.Drawing.Point(218, 101)
         Me.TextBox19.Name = "TextBox19"
-        Me.TextBox19.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox19.Size = New System.Drawing.Size(64, 20)
         Me.TextBox19.TabIndex = 142
         Me.TextBox19.Text = "0"
         '
         'Label71
         '
-        Me.Label71.Location = New System.Drawing.Point(TTP_DATATYPE, 100)
+        Me.Label71.Location = New System.Drawing.Point(32, 100)
         Me.Label71.Name = "Label71"
         Me.Label71.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label71.Size = New System.Drawing.Size(183, 22)
@@ -303,13 +303,13 @@ Partial Public Class MainForm
         '
         Me.TextBox20.Location = New System.Drawing.Point(218, 77)
         Me.TextBox20.Name = "TextBox20"
-        Me.TextBox20.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox20.Size = New System.Drawing.Size(64, 20)
         Me.TextBox20.TabIndex = 140
         Me.TextBox20.Text = "0"
         '
         'Label72
         '
-        Me.Label72.Location = New System.Drawing.Point(TTP_DATATYPE, 76)
+        Me.Label72.Location = New System.Drawing.Point(32, 76)
         Me.Label72.Name = "Label72"
         Me.Label72.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label72.Size = New System.Drawing.Size(183, 22)
@@ -321,7 +321,7 @@ Partial Public Class MainForm
         '
         Me.TextBox21.Location = New System.Drawing.Point(245, 48)
         Me.TextBox21.Name = "TextBox21"
-        Me.TextBox21.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox21.Size = New System.Drawing.Size(64, 20)
         Me.TextBox21.TabIndex = 3
         Me.TextBox21.Text = "0"
         '
@@ -339,7 +339,7 @@ Partial Public Class MainForm
         '
         Me.TextBox22.Location = New System.Drawing.Point(245, 24)
         Me.TextBox22.Name = "TextBox22"
-        Me.TextBox22.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox22.Size = New System.Drawing.Size(64, 20)
         Me.TextBox22.TabIndex = 2
         Me.TextBox22.Text = "0"
         '
@@ -393,7 +393,7 @@ Partial Public Class MainForm
         '
         Me.TextBox25.Location = New System.Drawing.Point(245, 53)
         Me.TextBox25.Name = "TextBox25"
-        Me.TextBox25.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.TextBox25.Size = New System.Drawing.Size(64, 21)
         Me.TextBox25.TabIndex = 3
         Me.TextBox25.Text = "0"
         '
@@ -411,7 +411,7 @@ Partial Public Class MainForm
         '
         Me.TextBox26.Location = New System.Drawing.Point(245, 24)
         Me.TextBox26.Name = "TextBox26"
-        Me.TextBox26.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.TextBox26.Size = New System.Drawing.Size(64, 21)
         Me.TextBox26.TabIndex = 2
         Me.TextBox26.Text = "0"
         '
@@ -488,13 +488,13 @@ Partial Public Class MainForm
         '
         Me.TextBox29.Location = New System.Drawing.Point(218, 101)
         Me.TextBox29.Name = "TextBox29"
-        Me.TextBox29.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox29.Size = New System.Drawing.Size(64, 20)
         Me.TextBox29.TabIndex = 142
         Me.TextBox29.Text = "0"
         '
         'Label81
         '
-        Me.Label81.Location = New System.Drawing.Point(TTP_DATATYPE, 100)
+        Me.Label81.Location = New System.Drawing.Point(32, 100)
         Me.Label81.Name = "Label81"
         Me.Label81.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label81.Size = New System.Drawing.Size(183, 22)
@@ -506,13 +506,13 @@ Partial Public Class MainForm
         '
         Me.TextBox30.Location = New System.Drawing.Point(218, 77)
         Me.TextBox30.Name = "TextBox30"
-        Me.TextBox30.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox30.Size = New System.Drawing.Size(64, 20)
         Me.TextBox30.TabIndex = 140
         Me.TextBox30.Text = "0"
         '
         'Label82
         '
-        Me.Label82.Location = New System.Drawing.Point(TTP_DATATYPE, 76)
+        Me.Label82.Location = New System.Drawing.Point(32, 76)
         Me.Label82.Name = "Label82"
         Me.Label82.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label82.Size = New System.Drawing.Size(183, 22)
@@ -524,7 +524,7 @@ Partial Public Class MainForm
         '
         Me.TextBox31.Location = New System.Drawing.Point(245, 48)
         Me.TextBox31.Name = "TextBox31"
-        Me.TextBox31.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox31.Size = New System.Drawing.Size(64, 20)
         Me.TextBox31.TabIndex = 3
         Me.TextBox31.Text = "0"
         '
@@ -542,7 +542,7 @@ Partial Public Class MainForm
         '
         Me.TextBox32.Location = New System.Drawing.Point(245, 24)
         Me.TextBox32.Name = "TextBox32"
-        Me.TextBox32.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox32.Size = New System.Drawing.Size(64, 20)
         Me.TextBox32.TabIndex = 2
         Me.TextBox32.Text = "0"
         '
@@ -597,7 +597,7 @@ Partial Public Class MainForm
         Me.T_PCDimMaxHeight.BackColor = System.Drawing.Color.White
         Me.T_PCDimMaxHeight.Location = New System.Drawing.Point(245, 47)
         Me.T_PCDimMaxHeight.Name = "T_PCDimMaxHeight"
-        Me.T_PCDimMaxHeight.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.T_PCDimMaxHeight.Size = New System.Drawing.Size(64, 21)
         Me.T_PCDimMaxHeight.TabIndex = 3
         Me.T_PCDimMaxHeight.Text = "0"
         '
@@ -616,7 +616,7 @@ Partial Public Class MainForm
         Me.T_PCDimMinHeight.BackColor = System.Drawing.Color.White
         Me.T_PCDimMinHeight.Location = New System.Drawing.Point(245, 21)
         Me.T_PCDimMinHeight.Name = "T_PCDimMinHeight"
-        Me.T_PCDimMinHeight.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.T_PCDimMinHeight.Size = New System.Drawing.Size(64, 21)
         Me.T_PCDimMinHeight.TabIndex = 2
         Me.T_PCDimMinHeight.Text = "0"
         '
@@ -702,7 +702,7 @@ Partial Public Class MainForm
         '
         Me.TextBox17.Location = New System.Drawing.Point(198, 51)
         Me.TextBox17.Name = "TextBox17"
-        Me.TextBox17.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.TextBox17.Size = New System.Drawing.Size(64, 21)
         Me.TextBox17.TabIndex = 146
         Me.TextBox17.Text = "0"
         '
@@ -720,7 +720,7 @@ Partial Public Class MainForm
         '
         Me.TextBox18.Location = New System.Drawing.Point(198, 21)
         Me.TextBox18.Name = "TextBox18"
-        Me.TextBox18.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.TextBox18.Size = New System.Drawing.Size(64, 21)
         Me.TextBox18.TabIndex = 144
         Me.TextBox18.Text = "0"
         '
@@ -840,13 +840,13 @@ Partial Public Class MainForm
         '
         Me.TextBox7.Location = New System.Drawing.Point(218, 101)
         Me.TextBox7.Name = "TextBox7"
-        Me.TextBox7.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox7.Size = New System.Drawing.Size(64, 20)
         Me.TextBox7.TabIndex = 142
         Me.TextBox7.Text = "0"
         '
         'Label42
         '
-        Me.Label42.Location = New System.Drawing.Point(TTP_DATATYPE, 100)
+        Me.Label42.Location = New System.Drawing.Point(32, 100)
         Me.Label42.Name = "Label42"
         Me.Label42.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label42.Size = New System.Drawing.Size(183, 22)
@@ -858,13 +858,13 @@ Partial Public Class MainForm
         '
         Me.TextBox8.Location = New System.Drawing.Point(218, 77)
         Me.TextBox8.Name = "TextBox8"
-        Me.TextBox8.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox8.Size = New System.Drawing.Size(64, 20)
         Me.TextBox8.TabIndex = 140
         Me.TextBox8.Text = "0"
         '
         'Label43
         '
-        Me.Label43.Location = New System.Drawing.Point(TTP_DATATYPE, 76)
+        Me.Label43.Location = New System.Drawing.Point(32, 76)
         Me.Label43.Name = "Label43"
         Me.Label43.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label43.Size = New System.Drawing.Size(183, 22)
@@ -876,7 +876,7 @@ Partial Public Class MainForm
         '
         Me.TextBox9.Location = New System.Drawing.Point(245, 48)
         Me.TextBox9.Name = "TextBox9"
-        Me.TextBox9.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox9.Size = New System.Drawing.Size(64, 20)
         Me.TextBox9.TabIndex = 3
         Me.TextBox9.Text = "0"
         '
@@ -894,7 +894,7 @@ Partial Public Class MainForm
         '
         Me.TextBox10.Location = New System.Drawing.Point(245, 24)
         Me.TextBox10.Name = "TextBox10"
-        Me.TextBox10.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox10.Size = New System.Drawing.Size(64, 20)
         Me.TextBox10.TabIndex = 2
         Me.TextBox10.Text = "0"
         '
@@ -948,7 +948,7 @@ Partial Public Class MainForm
         '
         Me.TextBox13.Location = New System.Drawing.Point(245, 53)
         Me.TextBox13.Name = "TextBox13"
-        Me.TextBox13.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.TextBox13.Size = New System.Drawing.Size(64, 21)
         Me.TextBox13.TabIndex = 3
         Me.TextBox13.Text = "0"
         '
@@ -966,7 +966,7 @@ Partial Public Class MainForm
         '
         Me.TextBox14.Location = New System.Drawing.Point(245, 24)
         Me.TextBox14.Name = "TextBox14"
-        Me.TextBox14.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.TextBox14.Size = New System.Drawing.Size(64, 21)
         Me.TextBox14.TabIndex = 2
         Me.TextBox14.Text = "0"
         '
@@ -1043,13 +1043,13 @@ Partial Public Class MainForm
         '
         Me.TextBox1.Location = New System.Drawing.Point(218, 101)
         Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox1.Size = New System.Drawing.Size(64, 20)
         Me.TextBox1.TabIndex = 142
         Me.TextBox1.Text = "0"
         '
         'Label12
         '
-        Me.Label12.Location = New System.Drawing.Point(TTP_DATATYPE, 100)
+        Me.Label12.Location = New System.Drawing.Point(32, 100)
         Me.Label12.Name = "Label12"
         Me.Label12.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label12.Size = New System.Drawing.Size(183, 22)
@@ -1061,13 +1061,13 @@ Partial Public Class MainForm
         '
         Me.TextBox2.Location = New System.Drawing.Point(218, 77)
         Me.TextBox2.Name = "TextBox2"
-        Me.TextBox2.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox2.Size = New System.Drawing.Size(64, 20)
         Me.TextBox2.TabIndex = 140
         Me.TextBox2.Text = "0"
         '
         'Label14
         '
-        Me.Label14.Location = New System.Drawing.Point(TTP_DATATYPE, 76)
+        Me.Label14.Location = New System.Drawing.Point(32, 76)
         Me.Label14.Name = "Label14"
         Me.Label14.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label14.Size = New System.Drawing.Size(183, 22)
@@ -1079,7 +1079,7 @@ Partial Public Class MainForm
         '
         Me.TextBox3.Location = New System.Drawing.Point(245, 48)
         Me.TextBox3.Name = "TextBox3"
-        Me.TextBox3.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox3.Size = New System.Drawing.Size(64, 20)
         Me.TextBox3.TabIndex = 3
         Me.TextBox3.Text = "0"
         '
@@ -1097,7 +1097,7 @@ Partial Public Class MainForm
         '
         Me.TextBox4.Location = New System.Drawing.Point(245, 24)
         Me.TextBox4.Name = "TextBox4"
-        Me.TextBox4.Size = New System.Drawing.Size(TTP_MISSMATCH, 20)
+        Me.TextBox4.Size = New System.Drawing.Size(64, 20)
         Me.TextBox4.TabIndex = 2
         Me.TextBox4.Text = "0"
         '

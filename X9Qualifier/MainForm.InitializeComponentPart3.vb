@@ -51,7 +51,7 @@ Partial Public Class MainForm
         Me.T_DimMaxHeight.BackColor = System.Drawing.Color.White
         Me.T_DimMaxHeight.Location = New System.Drawing.Point(245, 47)
         Me.T_DimMaxHeight.Name = "T_DimMaxHeight"
-        Me.T_DimMaxHeight.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.T_DimMaxHeight.Size = New System.Drawing.Size(64, 21)
         Me.T_DimMaxHeight.TabIndex = 3
         Me.T_DimMaxHeight.Text = "0"
         '
@@ -70,7 +70,7 @@ Partial Public Class MainForm
         Me.T_DimMinHeight.BackColor = System.Drawing.Color.White
         Me.T_DimMinHeight.Location = New System.Drawing.Point(245, 21)
         Me.T_DimMinHeight.Name = "T_DimMinHeight"
-        Me.T_DimMinHeight.Size = New System.Drawing.Size(TTP_MISSMATCH, 21)
+        Me.T_DimMinHeight.Size = New System.Drawing.Size(64, 21)
         Me.T_DimMinHeight.TabIndex = 2
         Me.T_DimMinHeight.Text = "0"
         '
@@ -174,7 +174,7 @@ Partial Public Class MainForm
         '
         'Label62
         '
-        Me.Label62.Location = New System.Drawing.Point(Canadian_X9_100_180_2006, 19)
+        Me.Label62.Location = New System.Drawing.Point(10, 19)
         Me.Label62.Name = "Label62"
         Me.Label62.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label62.Size = New System.Drawing.Size(47, 22)
@@ -678,7 +678,7 @@ Partial Public Class MainForm
         '
         'Label35
         '
-        Me.Label35.Location = New System.Drawing.Point(Wells_Fargo_936, 45)
+        Me.Label35.Location = New System.Drawing.Point(11, 45)
         Me.Label35.Name = "Label35"
         Me.Label35.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label35.Size = New System.Drawing.Size(68, 22)
@@ -697,7 +697,7 @@ Partial Public Class MainForm
         '
         'Label36
         '
-        Me.Label36.Location = New System.Drawing.Point(Wells_Fargo_936, 19)
+        Me.Label36.Location = New System.Drawing.Point(11, 19)
         Me.Label36.Name = "Label36"
         Me.Label36.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label36.Size = New System.Drawing.Size(68, 22)
@@ -1044,7 +1044,7 @@ Partial Public Class MainForm
         Me.CorrectorGoAll.BackColor = System.Drawing.Color.FromArgb(CType(CType(130, Byte), Integer), CType(CType(27, Byte), Integer), CType(CType(180, Byte), Integer))
         Me.CorrectorGoAll.Font = New System.Drawing.Font("Microsoft Sans Serif", 14.25!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.CorrectorGoAll.ForeColor = System.Drawing.SystemColors.Control
-        Me.CorrectorGoAll.Location = New System.Drawing.Point(115, TTP_SUBFILE)
+        Me.CorrectorGoAll.Location = New System.Drawing.Point(115, 128)
         Me.CorrectorGoAll.Name = "CorrectorGoAll"
         Me.CorrectorGoAll.Size = New System.Drawing.Size(80, 56)
         Me.CorrectorGoAll.TabIndex = 173
