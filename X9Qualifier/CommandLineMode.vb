@@ -311,8 +311,8 @@ Class CommandLineMode
         Dim versionsub As Integer
         Dim versionbuild As Integer
 
-        Dim dcscdataXtractr As String
-        Dim TIFFCorrsource As String
+        Dim sourcelogfilepath As String
+        Dim TIFFCorrectDest As String
         Dim actionsource As String
         Dim actiondest As String
         Dim actionsourcepath As String
@@ -992,16 +992,16 @@ Class CommandLineMode
                     arg = IO.Path.GetFileName(InputFilePath)
                     ' The library's working log drops the extension (a.log); the copy in the
                     ' results directory keeps it (a.x937.log).
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     ' Copy overwrites an existing results log. A failed copy is only logged and
                     ' does not change the exit code.
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
                 Case "CorrectBadCharacters" 'This is for the CorrectBadCharacters Function for VB
@@ -1023,12 +1023,12 @@ Class CommandLineMode
                     ' An empty destination or "*" means the input file name inside the results
                     ' directory. For example, C:\out and a.x937 give C:\out\a.x937.
                     If InputDestinationFilePath = "" Or InputDestinationFilePath = "*" Then
-                        TIFFCorrsource = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
+                        TIFFCorrectDest = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
                     Else
-                        TIFFCorrsource = InputDestinationFilePath
+                        TIFFCorrectDest = InputDestinationFilePath
                     End If
 
-                    secondaryfunction = Me.x9qobj.TIFFCorrect(InputFilePath, TIFFCorrsource, 1)
+                    secondaryfunction = Me.x9qobj.TIFFCorrect(InputFilePath, TIFFCorrectDest, 1)
 
                     If CBool(secondaryfunction) = False Then
                         actionsource = "Pass - "
@@ -1041,11 +1041,11 @@ Class CommandLineMode
 
                 Case "TIFFImageCorrect" 'This is for the TIFFImageCorrect function 
                     If InputDestinationFilePath = "" Or InputDestinationFilePath = "*" Then
-                        TIFFCorrsource = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
+                        TIFFCorrectDest = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
                     Else
-                        TIFFCorrsource = InputDestinationFilePath
+                        TIFFCorrectDest = InputDestinationFilePath
                     End If
-                    secondaryfunction = Me.x9qobj.TIFFImageCorrect(InputFilePath, TIFFCorrsource, 1)
+                    secondaryfunction = Me.x9qobj.TIFFImageCorrect(InputFilePath, TIFFCorrectDest, 1)
                     If CBool(secondaryfunction) = False Then
                         actionsource = "Pass - "
                         actionsource = actionsource & "TIFFImageCorrect" & vbCrLf
@@ -1071,14 +1071,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
                 ' On success the version report text becomes the logged message.
@@ -1198,14 +1198,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
 
@@ -1245,14 +1245,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = System.IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
 
@@ -1332,14 +1332,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = System.IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
 

@@ -17,7 +17,7 @@ Partial Public Class MainForm
         ' Combo index 0 maps to code 1. With nothing selected the code is 0.
         nUCDEncodingType = C_Encoding.SelectedIndex + 1
         nByteOrder = C_ByteOrder.SelectedIndex + 1
-        Dim bMstr As IntPtr
+        Dim hInstance As IntPtr
 
         Dim strMess As String
         Dim strLastDigitMess As String
@@ -172,8 +172,8 @@ Partial Public Class MainForm
         x9qobj.AnalysisFile = VBG.g_AnalysisFile
 
         ' The progress dialog takes this module's instance handle as a 32-bit Integer.
-        bMstr = System.Runtime.InteropServices.Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
-        x9qobj.StartProgressDialog(Me.Handle, CType(bMstr.ToInt32, Integer), "Convert to UCD 187")
+        hInstance = System.Runtime.InteropServices.Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
+        x9qobj.StartProgressDialog(Me.Handle, CType(hInstance.ToInt32, Integer), "Convert to UCD 187")
         Me.Cursor = Cursors.WaitCursor
 
         ' 0 is success. 138, 150, 151 and 152 are completions with warnings. Any other value is a

@@ -47,7 +47,7 @@ Partial Public Class MainForm
         Dim nX9Result As Integer
         Dim strSummary As String
         Dim nResultCount As Integer
-        Dim strMethodOriginalFilnam As String
+        Dim strMethodOriginalFilename As String
         Dim strMethodPickFilename As String
         Dim strMethodSourceFile As String
         Dim strMethodResultsDir As String
@@ -60,7 +60,7 @@ Partial Public Class MainForm
         Dim nDoRepairImages As Boolean
         Dim bMethodBigEndianCorrection As Boolean
         Dim fi As FileInfo
-        Dim strSourceFilcNoCorrect As String
+        Dim strSourceFileNoCorrect As String
         Dim strLookaheadFilename As String
 
         'Read the source encoding and byte order selected on the form.
@@ -79,10 +79,10 @@ Partial Public Class MainForm
         strSummaryDir = ""
         strSourceFilename = ""
         strWorkDirNoCorrect = ""
-        strSourceFilcNoCorrect = ""
+        strSourceFileNoCorrect = ""
         strLookaheadFilename = ""
         strMethodPickFilename = ""
-        strMethodOriginalFilnam = ""
+        strMethodOriginalFilename = ""
         strMethodSourceFile = ""
 
         nFileCorrectableResult = 0
@@ -223,13 +223,13 @@ Partial Public Class MainForm
                     strSummaryDir = VBG.g_ax9resultsDir
                 End If
 
-                strMethodOriginalFilnam = Path.GetFileName(T_Filename.Text)
+                strMethodOriginalFilename = Path.GetFileName(T_Filename.Text)
                 strMethodSourceFile = VBG.g_PickFile
                 x9qobj.WorkingDirectory = strOriginalFileDir
                 x9qobj.DestinationFile = ""
                 ' For example, source C:\data\in.937 with working directory C:\data\Images gives
                 ' C:\data\Images\in.937_nc.lst.
-                strMethodPickFilename = strOriginalFileDir + "\" + strMethodOriginalFilnam + "_nc.lst"
+                strMethodPickFilename = strOriginalFileDir + "\" + strMethodOriginalFilename + "_nc.lst"
                 x9qobj.PickFile = strMethodPickFilename
                 'create the not correctable list
                 nVBReturnValue = x9qobj.CreateNotCorrectableList(strMethodSourceFile)
@@ -290,7 +290,7 @@ Partial Public Class MainForm
                 ' On a zero result, WorkDir\<source name>_COPY.937 is kept as the _del file. On
                 ' any other result, the _del filename is cleared.
                 If (nX9Result = 0) Then
-                    strMessage = strWorkDirNoCorrect + "\" + strMethodOriginalFilnam + "_COPY.937"
+                    strMessage = strWorkDirNoCorrect + "\" + strMethodOriginalFilename + "_COPY.937"
                     Try
                         ' CopyFile does not overwrite by default and throws if the target exists,
                         ' so any old _del file is removed first. A missing file is ignored.
@@ -308,17 +308,17 @@ Partial Public Class MainForm
                     g_nActiveQualifierResult = 0
                     g_nActiveCorrectTIFFResult = 0
                 End If
-                strMethodOriginalFilnam = Path.GetFileName(T_Filename.Text)
-                strSourceFilcNoCorrect = strWorkDirNoCorrect + "\" + strMethodOriginalFilnam
+                strMethodOriginalFilename = Path.GetFileName(T_Filename.Text)
+                strSourceFileNoCorrect = strWorkDirNoCorrect + "\" + strMethodOriginalFilename
                 Try
-                    My.Computer.FileSystem.DeleteFile(strSourceFilcNoCorrect)
+                    My.Computer.FileSystem.DeleteFile(strSourceFileNoCorrect)
                 Catch ex As Exception
                 End Try
                 ' The original source is copied into WorkDir, so ListDelete works on the copy and
                 ' the user's file is never modified.
-                My.Computer.FileSystem.CopyFile(T_Filename.Text, strSourceFilcNoCorrect)
+                My.Computer.FileSystem.CopyFile(T_Filename.Text, strSourceFileNoCorrect)
                 x9qobj.WorkingDirectory = strOriginalFileDir
-                nX9Result = x9qobj.ListDelete(strSourceFilcNoCorrect, strMethodPickFilename)
+                nX9Result = x9qobj.ListDelete(strSourceFileNoCorrect, strMethodPickFilename)
                 ' Without the filtered file there is nothing to correct: the run stops with the
                 ' library's message and turns the buttons back on.
                 If (nX9Result <> 0) Then
@@ -335,8 +335,8 @@ Partial Public Class MainForm
                 End If
                 ' The filtered result is read from the working directory and copied into WorkDir.
                 ' That copy becomes the source passed to the corrector.
-                strLookaheadFilename = strOriginalFileDir + "\" + strMethodOriginalFilnam + "_COPY.937"
-                strSourceFilename = strWorkDirNoCorrect + "\" + strMethodOriginalFilnam + "_COPY.937"
+                strLookaheadFilename = strOriginalFileDir + "\" + strMethodOriginalFilename + "_COPY.937"
+                strSourceFilename = strWorkDirNoCorrect + "\" + strMethodOriginalFilename + "_COPY.937"
                 Try
                     My.Computer.FileSystem.DeleteFile(strSourceFilename)
                 Catch ex As Exception

@@ -46,7 +46,7 @@ Partial Public Class MainForm
         Dim strMessage As String = ""
         Dim strSubMessage As String = ""
         Dim strExt As String = ""
-        Dim a2u As String = ""
+        Dim strSourceFile As String = ""
         Dim strResultFile As String = ""
         Dim strReportFile As String = ""
         Dim strTemp As String = ""
@@ -251,7 +251,7 @@ Partial Public Class MainForm
         T_QualifierStatus.Text = strMessage
         T_QualifierStatus.BackColor = Color.White
         T_QualifierStatus.ForeColor = Color.Black
-        a2u = T_Filename.Text
+        strSourceFile = T_Filename.Text
         ' All run buttons stay disabled while the library call blocks, so no second operation can
         ' start. They are enabled again before the return code is examined.
         CorrectorGo.Enabled = False
@@ -303,7 +303,7 @@ Partial Public Class MainForm
         ' is stopped only after MicrCorrection returns.
         x9qobj.StartProgressDialog(Me.Handle, intPtr, "Correct MICR Progress")
         Me.Cursor = Cursors.WaitCursor
-        nIntReturnCode = x9qobj.MicrCorrection(a2u, strFullMICRPickFile)
+        nIntReturnCode = x9qobj.MicrCorrection(strSourceFile, strFullMICRPickFile)
         Me.Cursor = Cursors.Default
         x9qobj.StopProgressDialog()
 
@@ -411,7 +411,7 @@ Partial Public Class MainForm
         End If
 
         If (nErrorloopcount > 0) Then
-            My.Computer.FileSystem.DeleteFile(a2u)
+            My.Computer.FileSystem.DeleteFile(strSourceFile)
             My.Computer.FileSystem.DeleteDirectory(strDetailFile, FileIO.DeleteDirectoryOption.DeleteAllContents)
         End If
         g_nActiveOperation = ACT_NONE

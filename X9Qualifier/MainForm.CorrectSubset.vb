@@ -182,7 +182,7 @@ Partial Public Class MainForm
             CorrectorGoAll.Enabled = False
             CorrectorGoBadChar.Enabled = False
             g_nActiveOperation = ACT_CORRECT
-            Dim x9qobja As IntPtr
+            Dim hInstance As IntPtr
             ' The non-correctable check runs only when a pick file is set and the last test
             ' recorded non-conforming items.
             If (VBG.g_PickFile <> "") And (g_nLastNonConformingCount <> 0) Then
@@ -359,8 +359,8 @@ Partial Public Class MainForm
             nInitObjectRec61and68Settings()
             ' The module handle of this assembly and the form handle go to the library's progress
             ' dialog, which is closed as soon as the conversion returns.
-            x9qobja = GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
-            x9qobj.StartProgressDialog(Me.Handle, CInt(x9qobja), "Correct Subset Progress")
+            hInstance = GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
+            x9qobj.StartProgressDialog(Me.Handle, CInt(hInstance), "Correct Subset Progress")
             Cursor = Cursors.WaitCursor
 
             ' nCorrectAddendum and strOpFilename start as 0 and empty and are read after this

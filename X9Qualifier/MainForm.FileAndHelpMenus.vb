@@ -14,7 +14,7 @@ Partial Public Class MainForm
         ' restores viewer gui items that were set to the default value
         Dim Hive As Microsoft.Win32.RegistryKey = Nothing
         Dim varValueData As String = ""
-        Dim g_SplitArray() As String
+        Dim arrSplit() As String
 
         ' Find the X9Viewer directory and filename
         ' set the relative paths
@@ -46,9 +46,9 @@ Partial Public Class MainForm
             Hive.Close()
             ' A quoted program path is the text between the first two quotes: "C:\V\x9viewer.exe"
             ' "%1" yields C:\V\x9viewer.exe. An unquoted command names it in its first word.
-            g_SplitArray = Split(varValueData, Chr(34))
-            If g_SplitArray.Length < 2 Then g_SplitArray = {"", Split(Trim(varValueData), " ")(0)}
-            VBG.g_strX9Viewer = g_SplitArray(1)
+            arrSplit = Split(varValueData, Chr(34))
+            If arrSplit.Length < 2 Then arrSplit = {"", Split(Trim(varValueData), " ")(0)}
+            VBG.g_strX9Viewer = arrSplit(1)
         End If
 
         ' restore the rest of the defaults
@@ -258,8 +258,8 @@ Partial Public Class MainForm
 
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim CurrentDirectory As String
-        Dim strTruncation As String
-        Dim strCanonDecoder As String
+        Dim strViewerDir As String
+        Dim strX9CoreDll As String
 
         ' create the application name, set the base title here
         ' the rest will be added when we shell this application
@@ -300,15 +300,15 @@ Partial Public Class MainForm
         ' Record the path for x9viewer
         ' if the ucdAnalysis app is in the same directory, it can be run via process
         ' shell command line
-        strTruncation = IO.Path.GetDirectoryName(VBG.g_strX9Viewer)
-        strCanonDecoder = My.Computer.FileSystem.CombinePath(strTruncation, "x9core.dll")
+        strViewerDir = IO.Path.GetDirectoryName(VBG.g_strX9Viewer)
+        strX9CoreDll = My.Computer.FileSystem.CombinePath(strViewerDir, "x9core.dll")
 
         ' default is to use the command line call method to execute the external app
         ' if the required files exist, then use the native calling sequence
         g_nUCDAnalysis_UseCommandLine = 1
 
         Try
-            If (System.IO.File.Exists(strCanonDecoder) = True) Then
+            If (System.IO.File.Exists(strX9CoreDll) = True) Then
                 g_nUCDAnalysis_UseCommandLine = 0
             End If
         Catch

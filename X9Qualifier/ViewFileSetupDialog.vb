@@ -69,38 +69,38 @@ Public Class ViewFileSetupDialog
     End Sub
 
     Private Sub B_X9ViewerBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B_X9ViewerBrowse.Click
-        Dim OFband As New OpenFileDialog
-        OFband.Title = "Select X9 Viewer"
-        OFband.Filter = "EXE Files|*.EXE|All Files|*.*"
+        Dim fileDialog As New OpenFileDialog
+        fileDialog.Title = "Select X9 Viewer"
+        fileDialog.Filter = "EXE Files|*.EXE|All Files|*.*"
         ' A cancelled browse keeps the current path.
-        If OFband.ShowDialog <> Windows.Forms.DialogResult.OK Then
+        If fileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then
             Exit Sub
         Else
-            T_X9Viewer.Text = OFband.FileName
+            T_X9Viewer.Text = fileDialog.FileName
         End If
     End Sub
 
     Private Sub B_XMLViewerBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B_XMLViewerBrowse.Click
-        Dim OFband As New OpenFileDialog
-        OFband.Title = "Select XML Viewer"
-        OFband.Filter = "EXE Files|*.EXE|All Files|*.*"
-        If OFband.ShowDialog <> Windows.Forms.DialogResult.OK Then
+        Dim fileDialog As New OpenFileDialog
+        fileDialog.Title = "Select XML Viewer"
+        fileDialog.Filter = "EXE Files|*.EXE|All Files|*.*"
+        If fileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then
             Exit Sub
         Else
-            T_XMLViewer.Text = OFband.FileName
+            T_XMLViewer.Text = fileDialog.FileName
         End If
 
 
     End Sub
 
     Private Sub B_txtViewerBrowse_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B_txtViewerBrowse.Click
-        Dim OFband As New OpenFileDialog
-        OFband.Title = "Select Log and Text Viewer"
-        OFband.Filter = "EXE Files|*.EXE|All Files|*.*"
-        If OFband.ShowDialog <> Windows.Forms.DialogResult.OK Then
+        Dim fileDialog As New OpenFileDialog
+        fileDialog.Title = "Select Log and Text Viewer"
+        fileDialog.Filter = "EXE Files|*.EXE|All Files|*.*"
+        If fileDialog.ShowDialog <> Windows.Forms.DialogResult.OK Then
             Exit Sub
         Else
-            T_txtViewer.Text = OFband.FileName
+            T_txtViewer.Text = fileDialog.FileName
         End If
     End Sub
 
