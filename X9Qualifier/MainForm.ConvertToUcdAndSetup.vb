@@ -412,7 +412,7 @@ Partial Public Class MainForm
             Return 0
         End If
 
-        strApplicationDataDirectory = g_nINIDirectory
+        strApplicationDataDirectory = g_strINIDirectory
         strNewTempDir = My.Computer.FileSystem.CombinePath(strApplicationDataDirectory, "X9QTemp")
 
         strMess = "It is required that a working directory be specified within the Setup menu - Folder and File Defaults dialog. "
@@ -517,7 +517,7 @@ Partial Public Class MainForm
         '+=============================================================+
         '| We couldn't find the folder. Just use the parent            |
         '+=============================================================+
-        strApplicationDataDirectory = g_nINIDirectory
+        strApplicationDataDirectory = g_strINIDirectory
         ' The fallback is X9QTemp under the settings folder. A new one is created without asking,
         ' and an existing one is erased only on Yes. Either way it becomes the working directory
         ' below.

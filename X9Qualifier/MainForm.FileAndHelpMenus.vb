@@ -277,8 +277,8 @@ Partial Public Class MainForm
 
         ' set the preset file name to blank, forces dialog to come up
         ' but it will default to last directory that was used
-        g_nINIFilename = ""
-        g_nINIDirectory = CurrentDirectory
+        g_strINIFilename = ""
+        g_strINIDirectory = CurrentDirectory
 
         CurrentDirectory = Application.StartupPath
         ' strip off the bin part if started in debug.
@@ -315,8 +315,8 @@ Partial Public Class MainForm
             ' eat the exception.
         End Try
 
-        ' The presets list is built last, after g_nINIDirectory holds its startup value.
-        g_PresetsList = New PresetsList("X9Qualifier", g_nINIDirectory, MenuQPresets, 9)
+        ' The presets list is built last, after g_strINIDirectory holds its startup value.
+        g_PresetsList = New PresetsList("X9Qualifier", g_strINIDirectory, MenuQPresets, 9)
     End Sub
 
     Private Sub g_PresetsList_LoadPresetsFile(ByVal file_name As String) Handles g_PresetsList.LoadPresetsFile
@@ -366,8 +366,8 @@ Partial Public Class MainForm
         End If
 
         ' ask the user for the filename and load the settings from the file
-        g_LoadPresetDialog.FileName = g_nINIFilename
-        g_LoadPresetDialog.InitialDirectory = g_nINIDirectory
+        g_LoadPresetDialog.FileName = g_strINIFilename
+        g_LoadPresetDialog.InitialDirectory = g_strINIDirectory
         g_LoadPresetDialog.Title = "Load Custom Presets File"
         g_LoadPresetDialog.Filter = "QPR Files|*.QPR|All Files|*.*"
 
@@ -379,15 +379,15 @@ Partial Public Class MainForm
         Else
             ' clear the file name and dir, then exit the load
             ' this forces a file dropdown screen for all operations.. desired
-            g_nINIFilename = ""
+            g_strINIFilename = ""
             Exit Sub
         End If
         ' ShowDialog does not change InitialDirectory, so this reads back the folder set before
-        ' the dialog. The chosen file's folder is held only in g_nINIFilename.
-        g_nINIDirectory = g_LoadPresetDialog.InitialDirectory
+        ' the dialog. The chosen file's folder is held only in g_strINIFilename.
+        g_strINIDirectory = g_LoadPresetDialog.InitialDirectory
 
         ' save the filename in a global INI dir an name struct, then we are done here
-        g_nINIFilename = restorestring
+        g_strINIFilename = restorestring
 
         ' 30 may 2006 clear the old qualifier and corrector results
         '            note that the correct results flag is not changed 
@@ -601,8 +601,8 @@ Partial Public Class MainForm
         Enable_UserInterfaceOptions()
 
         ' get the q config ini filename to save the data structures into
-        g_SavePresetDialog.FileName = g_nINIFilename
-        g_SavePresetDialog.InitialDirectory = g_nINIDirectory
+        g_SavePresetDialog.FileName = g_strINIFilename
+        g_SavePresetDialog.InitialDirectory = g_strINIDirectory
         ' The dialog accepts a new file name and asks before replacing an existing one.
         g_SavePresetDialog.CheckFileExists = False
         g_SavePresetDialog.OverwritePrompt = True
@@ -617,15 +617,15 @@ Partial Public Class MainForm
         Else
             ' clear the file name and dir, then exit the load
             ' this forces a file dropdown screen for all operations.. desired
-            g_nINIFilename = ""
+            g_strINIFilename = ""
             Exit Sub
         End If
         ' ShowDialog does not change InitialDirectory, so this keeps the folder set before the
         ' dialog rather than the folder of the saved file.
-        g_nINIDirectory = g_SavePresetDialog.InitialDirectory
+        g_strINIDirectory = g_SavePresetDialog.InitialDirectory
 
         ' save the filename in a global INI dir an name struct, then we are done here
-        g_nINIFilename = restorestring
+        g_strINIFilename = restorestring
 
         ' 30 may 2006 clear the old qualifier and corrector results
         '            note that the correct results flag is not changed 
@@ -650,7 +650,7 @@ Partial Public Class MainForm
             strErrorMessage = String.Format("There was a problem saving the presets file: ")
             strErrorMessage = strErrorMessage + restorestring
             MessageBox.Show(strErrorMessage, "X9 Qualifier Save Custom Presets Error")
-            ' On failure, the title and recent list are untouched, but g_nINIFilename already
+            ' On failure, the title and recent list are untouched, but g_strINIFilename already
             ' names the failed file.
             Exit Sub
         End If

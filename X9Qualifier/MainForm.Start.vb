@@ -73,8 +73,8 @@ Partial Public Class MainForm
         g_ofdSelectSourceDialog = New System.Windows.Forms.OpenFileDialog
         g_sfdSelectCorrectorDialog = New System.Windows.Forms.SaveFileDialog
         g_sfdSelectCorrectorMicrDialog = New System.Windows.Forms.SaveFileDialog
-        g_nINIDirectory = "c:\Program Files\melsaria\X9Qualifier\bin"
-        g_nINIFilename = ""
+        g_strINIDirectory = "c:\Program Files\melsaria\X9Qualifier\bin"
+        g_strINIFilename = ""
         g_SavePresetDialog = New System.Windows.Forms.SaveFileDialog
         g_LoadPresetDialog = New System.Windows.Forms.OpenFileDialog
         g_ofdTIFFCorrectSelectSource = New System.Windows.Forms.OpenFileDialog

@@ -157,10 +157,9 @@ Partial Public Class MainForm
     Private g_sfdSelectCorrectorDialog As SaveFileDialog
     Private g_sfdSelectCorrectorMicrDialog As SaveFileDialog
     ''' <summary>
-    ''' Both names are String. The As clause applies to every name in the list, whatever the n
-    ''' prefix suggests.
+    ''' Both names are String. The As clause applies to every name in the list.
     ''' </summary>
-    Private g_nINIDirectory, g_nINIFilename As String
+    Private g_strINIDirectory, g_strINIFilename As String
     Private g_SavePresetDialog As SaveFileDialog
     Private g_LoadPresetDialog As OpenFileDialog
     Private g_ofdTIFFCorrectSelectSource As OpenFileDialog
