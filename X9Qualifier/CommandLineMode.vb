@@ -958,7 +958,7 @@ Class CommandLineMode
         ' Must come after the IRD match setting above, because it overrides that setting. With
         ' MICR confidence 0 and an RCC threshold above 50 (for example 100), IRD matching is
         ' forced off and the threshold is passed on as an integer.
-        If CBool(defMinMicrConfidence = 0) And (defMinRCCThreshold > 50) Then
+        If (defMinMicrConfidence = 0) And (defMinRCCThreshold > 50) Then
             Me.x9qobj.EnableIRDMicrMatch = False
             Me.x9qobj.NotOriginallyPaperThreshold = CInt(defMinRCCThreshold)
         End If
@@ -1408,9 +1408,9 @@ Class CommandLineMode
         ' code. For example, -156 exits as 156 and keeps its detailed message.
         If secondaryfunction > 4000 And secondaryfunction < 5000 Then
             actionsource = String.Format("Returned with delete count = {0}", secondaryfunction - 4000)
-        ElseIf CBool(secondaryfunction > 0) Then
+        ElseIf (secondaryfunction > 0) Then
             actionsource = String.Format("Returned with error = {0}", secondaryfunction)
-        ElseIf CBool(secondaryfunction < 0) Then
+        ElseIf (secondaryfunction < 0) Then
             secondaryfunction = -secondaryfunction
         End If
         Me.VBG.logMessage(actionsource)

@@ -173,7 +173,7 @@ Partial Public Class MainForm
 
         ' The progress dialog takes this module's instance handle as a 32-bit Integer.
         hInstance = System.Runtime.InteropServices.Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
-        x9qobj.StartProgressDialog(Me.Handle, CType(hInstance.ToInt32, Integer), "Convert to UCD 187")
+        x9qobj.StartProgressDialog(Me.Handle, hInstance.ToInt32, "Convert to UCD 187")
         Me.Cursor = Cursors.WaitCursor
 
         ' 0 is success. 138, 150, 151 and 152 are completions with warnings. Any other value is a

@@ -52,7 +52,7 @@ Partial Public Class MainForm
         ' already in progress is not reset here.
         g_nActiveOperation = ACT_NONE
         ' Clear the Qualifier progress bar:
-        CType(x9qobj, IX9Lib).ProgressStatus = CType(0, X9ProgressStatus)
+        x9qobj.ProgressStatus = CType(0, X9ProgressStatus)
 
         ' With either field empty, the result flags and the status box are reset.
         ' g_nActiveCorrectTIFFResult 0 makes both view methods return at once.
@@ -533,8 +533,8 @@ Partial Public Class MainForm
                 gstrTIFFCorrectorImageViewCommand = "rundll32.exe C:\WINDOWS\System32\shimgvw.dll,ImageView_Fullscreen " + T_TIFFCorrectorSource.Text
 
                 ShowErrorMessage = "Now calling the TIFF file viewer using the following options" & vbCrLf
-                CType(x9qobj, IX9Lib).LogMessage(ShowErrorMessage)
-                CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                x9qobj.LogMessage(ShowErrorMessage)
+                x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
 
                 Try
                     ' Show the image
@@ -544,8 +544,8 @@ Partial Public Class MainForm
                     ' argument.
                     gstrTIFFCorrectorImageViewCommand = """" & "MSPAINT.EXE" & """ """ + T_TIFFCorrectorSource.Text & """"
                     ShowErrorMessage = "Now calling MSPaint using the following options" & vbCrLf
-                    CType(x9qobj, IX9Lib).LogMessage(ShowErrorMessage)
-                    CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                    x9qobj.LogMessage(ShowErrorMessage)
+                    x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
                     Try
                         RetValue = Shell(gstrTIFFCorrectorImageViewCommand, AppWinStyle.NormalFocus)
                     Catch exception2 As Exception
@@ -629,8 +629,8 @@ Partial Public Class MainForm
                 ' Create the view command -- Linking in the image viewing commandline:
                 gstrTIFFCorrectorImageViewCommand = "rundll32.exe C:\WINDOWS\System32\shimgvw.dll,ImageView_Fullscreen " + strCorrectTIFFDestinationFileName
                 msg = "Now calling the TIFF file viewer using the following options" & vbCrLf
-                CType(x9qobj, IX9Lib).LogMessage(msg)
-                CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                x9qobj.LogMessage(msg)
+                x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
 
                 Try
                     ' Show the image
@@ -638,8 +638,8 @@ Partial Public Class MainForm
                 Catch exception1 As Exception
                     gstrTIFFCorrectorImageViewCommand = """" & "MSPAINT.EXE" & """ """ + strCorrectTIFFDestinationFileName + """"
                     msg = "Now calling MSPaint using the following options" & vbCrLf
-                    CType(x9qobj, IX9Lib).LogMessage(msg)
-                    CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                    x9qobj.LogMessage(msg)
+                    x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
                     Try
                         RetValue = Shell(gstrTIFFCorrectorImageViewCommand, AppWinStyle.NormalFocus)
                     Catch exception2 As Exception
