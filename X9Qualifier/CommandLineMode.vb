@@ -1,6 +1,3 @@
-Imports MelsaRia
-Imports MelsaRia.X9Lib
-
 ''' <summary>
 ''' Runs the program without the GUI. It reads the INI settings and the command-line arguments,
 ''' pushes the check limits and test flags into the X9 library object, runs one named function, logs

@@ -2,10 +2,7 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
-Imports System.Reflection
-Imports System.Threading
 
-Imports System.IO
 Imports System.Math
 
 Imports MelsaRia.X9Lib

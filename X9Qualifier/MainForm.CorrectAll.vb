@@ -1,7 +1,4 @@
-Imports System
-Imports Microsoft.VisualBasic
 Imports System.IO
-Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices.Marshal
 
 Imports MelsaRia.X9Lib

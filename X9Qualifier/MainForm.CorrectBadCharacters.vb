@@ -1,5 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports System.Reflection
 Imports System.IO
 Imports MelsaRia.X9Lib
 

@@ -1,8 +1,5 @@
-Imports System.Security.Principal
 Imports System.IO
-Imports System.Text.RegularExpressions
 
-Imports System.Runtime
 Imports System.Runtime.InteropServices
 Imports MelsaRia
 

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports Microsoft.VisualBasic.ApplicationServices
 Imports System.IO
 Imports System.Runtime.InteropServices.Marshal
 

@@ -3,9 +3,7 @@ Option Explicit On
 
 Imports System.Threading
 Imports System.IO
-Imports Microsoft.VisualBasic.FileIO
 Imports Microsoft.Win32
-Imports MelsaRia.X9Lib
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form

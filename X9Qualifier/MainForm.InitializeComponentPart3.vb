@@ -1,10 +1,3 @@
-Imports VB = Microsoft.VisualBasic
-Imports System.IO
-Imports System.Text
-Imports System.Windows.Forms
-
-
-
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
 

@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.ControlChars
-Imports System
 
 Partial Public Class MainForm
 	Inherits System.Windows.Forms.Form

@@ -1,8 +1,6 @@
 Imports System.IO
 Imports MelsaRia.X9Lib
 Imports MelsaRia.Licensing
-Imports System
-Imports System.Runtime.InteropServices
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form

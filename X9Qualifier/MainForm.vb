@@ -1,4 +1,3 @@
-Imports System.io
 Imports System.Runtime.InteropServices
 
 Partial Public Class MainForm
