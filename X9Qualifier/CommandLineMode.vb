@@ -1,6 +1,3 @@
-Imports MelsaRia
-Imports MelsaRia.X9Lib
-
 ''' <summary>
 ''' Runs the program without the GUI. It reads the INI settings and the command-line arguments,
 ''' pushes the check limits and test flags into the X9 library object, runs one named function, logs
@@ -311,8 +308,8 @@ Class CommandLineMode
         Dim versionsub As Integer
         Dim versionbuild As Integer
 
-        Dim dcscdataXtractr As String
-        Dim TIFFCorrsource As String
+        Dim sourcelogfilepath As String
+        Dim TIFFCorrectDest As String
         Dim actionsource As String
         Dim actiondest As String
         Dim actionsourcepath As String
@@ -958,7 +955,7 @@ Class CommandLineMode
         ' Must come after the IRD match setting above, because it overrides that setting. With
         ' MICR confidence 0 and an RCC threshold above 50 (for example 100), IRD matching is
         ' forced off and the threshold is passed on as an integer.
-        If CBool(defMinMicrConfidence = 0) And (defMinRCCThreshold > 50) Then
+        If (defMinMicrConfidence = 0) And (defMinRCCThreshold > 50) Then
             Me.x9qobj.EnableIRDMicrMatch = False
             Me.x9qobj.NotOriginallyPaperThreshold = CInt(defMinRCCThreshold)
         End If
@@ -992,16 +989,16 @@ Class CommandLineMode
                     arg = IO.Path.GetFileName(InputFilePath)
                     ' The library's working log drops the extension (a.log); the copy in the
                     ' results directory keeps it (a.x937.log).
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     ' Copy overwrites an existing results log. A failed copy is only logged and
                     ' does not change the exit code.
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
                 Case "CorrectBadCharacters" 'This is for the CorrectBadCharacters Function for VB
@@ -1023,12 +1020,12 @@ Class CommandLineMode
                     ' An empty destination or "*" means the input file name inside the results
                     ' directory. For example, C:\out and a.x937 give C:\out\a.x937.
                     If InputDestinationFilePath = "" Or InputDestinationFilePath = "*" Then
-                        TIFFCorrsource = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
+                        TIFFCorrectDest = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
                     Else
-                        TIFFCorrsource = InputDestinationFilePath
+                        TIFFCorrectDest = InputDestinationFilePath
                     End If
 
-                    secondaryfunction = Me.x9qobj.TIFFCorrect(InputFilePath, TIFFCorrsource, 1)
+                    secondaryfunction = Me.x9qobj.TIFFCorrect(InputFilePath, TIFFCorrectDest, 1)
 
                     If CBool(secondaryfunction) = False Then
                         actionsource = "Pass - "
@@ -1041,11 +1038,11 @@ Class CommandLineMode
 
                 Case "TIFFImageCorrect" 'This is for the TIFFImageCorrect function 
                     If InputDestinationFilePath = "" Or InputDestinationFilePath = "*" Then
-                        TIFFCorrsource = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
+                        TIFFCorrectDest = resultscd & "\" & System.IO.Path.GetFileName(InputFilePath)
                     Else
-                        TIFFCorrsource = InputDestinationFilePath
+                        TIFFCorrectDest = InputDestinationFilePath
                     End If
-                    secondaryfunction = Me.x9qobj.TIFFImageCorrect(InputFilePath, TIFFCorrsource, 1)
+                    secondaryfunction = Me.x9qobj.TIFFImageCorrect(InputFilePath, TIFFCorrectDest, 1)
                     If CBool(secondaryfunction) = False Then
                         actionsource = "Pass - "
                         actionsource = actionsource & "TIFFImageCorrect" & vbCrLf
@@ -1071,14 +1068,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
                 ' On success the version report text becomes the logged message.
@@ -1198,14 +1195,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
 
@@ -1245,14 +1242,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = System.IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
 
@@ -1332,14 +1329,14 @@ Class CommandLineMode
                     actiondest = resultscd
                     actionsourcepath = InputWorkingDirectory
                     arg = System.IO.Path.GetFileName(InputFilePath)
-                    dcscdataXtractr = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
+                    sourcelogfilepath = actionsourcepath & "\" & System.IO.Path.GetFileNameWithoutExtension(arg) & ".log"
                     logfilepath = actiondest & "\" & System.IO.Path.GetFileName(arg) & ".log"
                     Try
-                        System.IO.File.Copy(dcscdataXtractr, logfilepath, True)
+                        System.IO.File.Copy(sourcelogfilepath, logfilepath, True)
                     Catch ex As Exception
                         arg = "There was a problem copying the log file to the results directory " & vbCrLf
                         Me.VBG.logMessage(arg)
-                        arg = "Source: " & dcscdataXtractr & " Destination: " & logfilepath & vbCrLf
+                        arg = "Source: " & sourcelogfilepath & " Destination: " & logfilepath & vbCrLf
                         Me.VBG.logMessage(arg)
                     End Try
 
@@ -1408,9 +1405,9 @@ Class CommandLineMode
         ' code. For example, -156 exits as 156 and keeps its detailed message.
         If secondaryfunction > 4000 And secondaryfunction < 5000 Then
             actionsource = String.Format("Returned with delete count = {0}", secondaryfunction - 4000)
-        ElseIf CBool(secondaryfunction > 0) Then
+        ElseIf (secondaryfunction > 0) Then
             actionsource = String.Format("Returned with error = {0}", secondaryfunction)
-        ElseIf CBool(secondaryfunction < 0) Then
+        ElseIf (secondaryfunction < 0) Then
             secondaryfunction = -secondaryfunction
         End If
         Me.VBG.logMessage(actionsource)

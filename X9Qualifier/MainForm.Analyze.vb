@@ -2,14 +2,10 @@ Option Strict Off
 Option Explicit On
 
 Imports System.Runtime.InteropServices
-Imports System.Reflection
-Imports System.Threading
 
-Imports System.IO
 Imports System.Math
 
 Imports MelsaRia.X9Lib
-Imports MelsaRia.X9Globals
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
@@ -50,7 +46,7 @@ Partial Public Class MainForm
         End If
         ' CheckForActivity returned 0 above, so the busy marker is cleared before this operation
         ' sets its own.
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
 
         If Me.T_SourceConvertToUCD.Text.Length = 0 Then
             MessageBox.Show("A source file has not been selected.", "Analyze Source")
@@ -85,29 +81,29 @@ Partial Public Class MainForm
         End If
 
         ' SelectedIndex is -1 with nothing selected, which gives 0 and falls through to "ucd". The
-        ' order of the combo items must match this chain, and the constants used for 10 and 11
-        ' mean the 10th and 11th items.
+        ' order of the combo items must match this chain, where each constant stands for the item
+        ' at that position (UCD187 is the 1st, Wells_Fargo_936 the 11th).
         nSource0Type = C_AnalyzerICLFormat.SelectedIndex() + 1
 
-        If nSource0Type = 1 Then
+        If nSource0Type = MainForm.UCD187 Then
             strCodeString = "ucd"
-        ElseIf nSource0Type = 2 Then
+        ElseIf nSource0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nSource0Type = 3 Then
+        ElseIf nSource0Type = MainForm.UCDViewPointe Then
             strCodeString = "vpt"
-        ElseIf nSource0Type = 4 Then
+        ElseIf nSource0Type = MainForm.UCDEndpoint Then
             strCodeString = "ept"
-        ElseIf nSource0Type = 5 Then
+        ElseIf nSource0Type = MainForm.UCDSVPCO Then
             strCodeString = "svpco"
-        ElseIf nSource0Type = 2 Then
+        ElseIf nSource0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nSource0Type = 6 Then
+        ElseIf nSource0Type = MainForm.DSTU_X937_2003 Then
             strCodeString = "937"
-        ElseIf nSource0Type = 7 Then
+        ElseIf nSource0Type = MainForm.Wachovia_DSTU_X937with61 Then
             strCodeString = "937w61"
-        ElseIf nSource0Type = 8 Then
+        ElseIf nSource0Type = MainForm.Wachovia_DSTU_X937without61 Then
             strCodeString = "937w"
-        ElseIf nSource0Type = 9 Then
+        ElseIf nSource0Type = MainForm.X9_100_180_2006 Then
             strCodeString = "180"
         ElseIf nSource0Type = MainForm.Canadian_X9_100_180_2006 Then
             strCodeString = "cdn"
@@ -179,7 +175,7 @@ Partial Public Class MainForm
 
             nConverted = 0
             ' From here on, no exit bypasses the reset to 0 below.
-            g_nActiveOperation = 4
+            g_nActiveOperation = ACT_ANALYSIS
 
             If (g_nUCDAnalysis_UseCommandLine = 0) Then
                 strLogFile = "Accessing X9 Viewer Assembly directly using the following command string: "
@@ -275,7 +271,7 @@ Partial Public Class MainForm
 
 
             ' The busy marker is cleared before any result message is shown.
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
             If (nConverted = 4) Then
                 MessageBox.Show("The X9 Viewer/Format Analyzer application was not available.", "Analyze Source", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
@@ -304,7 +300,7 @@ Partial Public Class MainForm
                 nErrorCount = nGetAnalysisFileErrorCount(strWorkingLog)
                 ' 1 records that the last result came from the source file. The destination
                 ' handler records 2.
-                g_nActiveAnalysisResult = 1
+                g_nActiveAnalysisResult = ACTIVE_ANALYSIS_SOURCE
                 If nErrorCount = 0 Then
                     MsgBox("Pass - no errors or non-conforming items were found in the ICL file.", , "Analyze Source")
                 Else
@@ -321,7 +317,7 @@ Partial Public Class MainForm
                 End If
 
             End If
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
         End If
 
     End Sub
@@ -362,7 +358,7 @@ Partial Public Class MainForm
         If nResult > 0 Then
             Exit Sub
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
 
         If Me.T_DestinationConvertToUCD.Text.Length = 0 Then
             MessageBox.Show("A destination file has not been selected.", "Analyze Destination")
@@ -393,25 +389,25 @@ Partial Public Class MainForm
 
         nDest0Type = C_AnalyzerICLFormat.SelectedIndex() + 1
 
-        If nDest0Type = 1 Then
+        If nDest0Type = MainForm.UCD187 Then
             strCodeString = "ucd"
-        ElseIf nDest0Type = 2 Then
+        ElseIf nDest0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nDest0Type = 3 Then
+        ElseIf nDest0Type = MainForm.UCDViewPointe Then
             strCodeString = "vpt"
-        ElseIf nDest0Type = 4 Then
+        ElseIf nDest0Type = MainForm.UCDEndpoint Then
             strCodeString = "ept"
-        ElseIf nDest0Type = 5 Then
+        ElseIf nDest0Type = MainForm.UCDSVPCO Then
             strCodeString = "svpco"
-        ElseIf nDest0Type = 2 Then
+        ElseIf nDest0Type = MainForm.UCDFRB Then
             strCodeString = "frb"
-        ElseIf nDest0Type = 6 Then
+        ElseIf nDest0Type = MainForm.DSTU_X937_2003 Then
             strCodeString = "937"
-        ElseIf nDest0Type = 7 Then
+        ElseIf nDest0Type = MainForm.Wachovia_DSTU_X937with61 Then
             strCodeString = "937w61"
-        ElseIf nDest0Type = 8 Then
+        ElseIf nDest0Type = MainForm.Wachovia_DSTU_X937without61 Then
             strCodeString = "937w"
-        ElseIf nDest0Type = 9 Then
+        ElseIf nDest0Type = MainForm.X9_100_180_2006 Then
             strCodeString = "180"
         ElseIf nDest0Type = MainForm.Canadian_X9_100_180_2006 Then
             strCodeString = "cdn"
@@ -469,7 +465,7 @@ Partial Public Class MainForm
 
             strArgString = strArgs
             nConverted = 0
-            g_nActiveOperation = 4
+            g_nActiveOperation = ACT_ANALYSIS
 
             If (g_nUCDAnalysis_UseCommandLine = 0) Then
 
@@ -537,7 +533,7 @@ Partial Public Class MainForm
                 End Try
             End If
 
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
             If (nConverted = 4) Then
                 MessageBox.Show("The X9 Viewer/Format Analyzer application was not available.", "Analyze Destination", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 Exit Sub
@@ -561,7 +557,7 @@ Partial Public Class MainForm
             If System.IO.File.Exists(strWorkingLog) Then
 
                 nErrorCount = nGetAnalysisFileErrorCount(strWorkingLog)
-                g_nActiveAnalysisResult = 2
+                g_nActiveAnalysisResult = ACTIVE_ANALYSIS_DEST
                 If nErrorCount = 0 Then
                     MsgBox("Pass - no errors or non-conforming items were found in the ICL file.", , "Analyze Destination")
                 Else
@@ -583,7 +579,7 @@ Partial Public Class MainForm
                 Exit Sub
             End If
 
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
         End If
 
     End Sub

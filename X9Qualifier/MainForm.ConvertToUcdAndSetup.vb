@@ -17,7 +17,7 @@ Partial Public Class MainForm
         ' Combo index 0 maps to code 1. With nothing selected the code is 0.
         nUCDEncodingType = C_Encoding.SelectedIndex + 1
         nByteOrder = C_ByteOrder.SelectedIndex + 1
-        Dim bMstr As IntPtr
+        Dim hInstance As IntPtr
 
         Dim strMess As String
         Dim strLastDigitMess As String
@@ -47,9 +47,9 @@ Partial Public Class MainForm
             Return
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = X9ProgressStatus.Go
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveQualifierResult = 0
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0
@@ -153,7 +153,7 @@ Partial Public Class MainForm
         CorrectorGoBadChar.Enabled = False
 
         ' 3 marks a conversion as running. It returns to 0 at the end of this method.
-        g_nActiveOperation = 3
+        g_nActiveOperation = ACT_CONVERT
 
         ' If setting the destination throws, an empty destination is set and the conversion still
         ' runs.
@@ -172,8 +172,8 @@ Partial Public Class MainForm
         x9qobj.AnalysisFile = VBG.g_AnalysisFile
 
         ' The progress dialog takes this module's instance handle as a 32-bit Integer.
-        bMstr = System.Runtime.InteropServices.Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
-        x9qobj.StartProgressDialog(Me.Handle, CType(bMstr.ToInt32, Integer), "Convert to UCD 187")
+        hInstance = System.Runtime.InteropServices.Marshal.GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
+        x9qobj.StartProgressDialog(Me.Handle, hInstance.ToInt32, "Convert to UCD 187")
         Me.Cursor = Cursors.WaitCursor
 
         ' 0 is success. 138, 150, 151 and 152 are completions with warnings. Any other value is a
@@ -233,7 +233,7 @@ Partial Public Class MainForm
         ' The conversion becomes the latest result and all other result flags are cleared,
         ' whatever nResult was.
         g_nActiveConversionResult = 1
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nLastNonConformingCount = 0
         g_nActiveQualifierResult = 0
         g_nActiveCorrectTIFFResult = 0
@@ -274,7 +274,7 @@ Partial Public Class MainForm
                 MessageBox.Show("There was a problem creating the summary file.", "Convert To UCD")
             End Try
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
 
     Private Sub SourceConvertToUCD_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles B_SourceConvertToUCD.Click
@@ -301,7 +301,7 @@ Partial Public Class MainForm
 
         ' Result flags and status are cleared even when the dialog is cancelled.
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0
         g_nActiveAnalysisResult = 0
@@ -412,7 +412,7 @@ Partial Public Class MainForm
             Return 0
         End If
 
-        strApplicationDataDirectory = g_nINIDirectory
+        strApplicationDataDirectory = g_strINIDirectory
         strNewTempDir = My.Computer.FileSystem.CombinePath(strApplicationDataDirectory, "X9QTemp")
 
         strMess = "It is required that a working directory be specified within the Setup menu - Folder and File Defaults dialog. "
@@ -517,7 +517,7 @@ Partial Public Class MainForm
         '+=============================================================+
         '| We couldn't find the folder. Just use the parent            |
         '+=============================================================+
-        strApplicationDataDirectory = g_nINIDirectory
+        strApplicationDataDirectory = g_strINIDirectory
         ' The fallback is X9QTemp under the settings folder. A new one is created without asking,
         ' and an existing one is erased only on Yes. Either way it becomes the working directory
         ' below.

@@ -1,7 +1,4 @@
-Imports System
-Imports Microsoft.VisualBasic
 Imports System.IO
-Imports System.Drawing.Printing
 Imports System.Runtime.InteropServices.Marshal
 
 Imports MelsaRia.X9Lib
@@ -47,7 +44,7 @@ Partial Public Class MainForm
         Dim nX9Result As Integer
         Dim strSummary As String
         Dim nResultCount As Integer
-        Dim strMethodOriginalFilnam As String
+        Dim strMethodOriginalFilename As String
         Dim strMethodPickFilename As String
         Dim strMethodSourceFile As String
         Dim strMethodResultsDir As String
@@ -60,7 +57,7 @@ Partial Public Class MainForm
         Dim nDoRepairImages As Boolean
         Dim bMethodBigEndianCorrection As Boolean
         Dim fi As FileInfo
-        Dim strSourceFilcNoCorrect As String
+        Dim strSourceFileNoCorrect As String
         Dim strLookaheadFilename As String
 
         'Read the source encoding and byte order selected on the form.
@@ -79,10 +76,10 @@ Partial Public Class MainForm
         strSummaryDir = ""
         strSourceFilename = ""
         strWorkDirNoCorrect = ""
-        strSourceFilcNoCorrect = ""
+        strSourceFileNoCorrect = ""
         strLookaheadFilename = ""
         strMethodPickFilename = ""
-        strMethodOriginalFilnam = ""
+        strMethodOriginalFilename = ""
         strMethodSourceFile = ""
 
         nFileCorrectableResult = 0
@@ -93,7 +90,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = X9ProgressStatus.Go
 
         ' Both names must be filled in. Otherwise the Else branch explains which one is missing
@@ -207,7 +204,7 @@ Partial Public Class MainForm
             CorrectorGoAll.Enabled = False
             CorrectorGoBadChar.Enabled = False
             ' This stays 2 while the run is in progress and is reset to 0 on every normal exit.
-            g_nActiveOperation = 2
+            g_nActiveOperation = ACT_CORRECT
             ' A not-correctable list is only built when a pick file exists and the last qualifier
             ' run found non-conforming items.
             If (VBG.g_PickFile <> "" And g_nLastNonConformingCount <> 0) Then
@@ -223,13 +220,13 @@ Partial Public Class MainForm
                     strSummaryDir = VBG.g_ax9resultsDir
                 End If
 
-                strMethodOriginalFilnam = Path.GetFileName(T_Filename.Text)
+                strMethodOriginalFilename = Path.GetFileName(T_Filename.Text)
                 strMethodSourceFile = VBG.g_PickFile
                 x9qobj.WorkingDirectory = strOriginalFileDir
                 x9qobj.DestinationFile = ""
                 ' For example, source C:\data\in.937 with working directory C:\data\Images gives
                 ' C:\data\Images\in.937_nc.lst.
-                strMethodPickFilename = strOriginalFileDir + "\" + strMethodOriginalFilnam + "_nc.lst"
+                strMethodPickFilename = strOriginalFileDir + "\" + strMethodOriginalFilename + "_nc.lst"
                 x9qobj.PickFile = strMethodPickFilename
                 'create the not correctable list
                 nVBReturnValue = x9qobj.CreateNotCorrectableList(strMethodSourceFile)
@@ -251,11 +248,11 @@ Partial Public Class MainForm
                         nFileCorrectableResult = 0
                     ElseIf (nVBReturnValue = MsgBoxResult.Cancel) Then
                         Me.Cursor = Cursors.Default
-                        g_nActiveCorrectorResult = 0
+                        g_nActiveCorrectorResult = CORRECT_NONE
                         T_QualifierStatus.Text = "Correct All operation canceled"
                         T_QualifierStatus.BackColor = Drawing.Color.White
                         T_QualifierStatus.ForeColor = Drawing.Color.Black
-                        g_nActiveOperation = 0
+                        g_nActiveOperation = ACT_NONE
                         CorrectorGo.Enabled = True
                         CorrectorGoAll.Enabled = True
                         QualifierGo.Enabled = True
@@ -290,7 +287,7 @@ Partial Public Class MainForm
                 ' On a zero result, WorkDir\<source name>_COPY.937 is kept as the _del file. On
                 ' any other result, the _del filename is cleared.
                 If (nX9Result = 0) Then
-                    strMessage = strWorkDirNoCorrect + "\" + strMethodOriginalFilnam + "_COPY.937"
+                    strMessage = strWorkDirNoCorrect + "\" + strMethodOriginalFilename + "_COPY.937"
                     Try
                         ' CopyFile does not overwrite by default and throws if the target exists,
                         ' so any old _del file is removed first. A missing file is ignored.
@@ -304,21 +301,21 @@ Partial Public Class MainForm
                     g_nActiveCorrectTIFFResult = 0
                 Else
                     g_strCorrectorDeletedItemFilename = ""
-                    g_nActiveCorrectorResult = 0
+                    g_nActiveCorrectorResult = CORRECT_NONE
                     g_nActiveQualifierResult = 0
                     g_nActiveCorrectTIFFResult = 0
                 End If
-                strMethodOriginalFilnam = Path.GetFileName(T_Filename.Text)
-                strSourceFilcNoCorrect = strWorkDirNoCorrect + "\" + strMethodOriginalFilnam
+                strMethodOriginalFilename = Path.GetFileName(T_Filename.Text)
+                strSourceFileNoCorrect = strWorkDirNoCorrect + "\" + strMethodOriginalFilename
                 Try
-                    My.Computer.FileSystem.DeleteFile(strSourceFilcNoCorrect)
+                    My.Computer.FileSystem.DeleteFile(strSourceFileNoCorrect)
                 Catch ex As Exception
                 End Try
                 ' The original source is copied into WorkDir, so ListDelete works on the copy and
                 ' the user's file is never modified.
-                My.Computer.FileSystem.CopyFile(T_Filename.Text, strSourceFilcNoCorrect)
+                My.Computer.FileSystem.CopyFile(T_Filename.Text, strSourceFileNoCorrect)
                 x9qobj.WorkingDirectory = strOriginalFileDir
-                nX9Result = x9qobj.ListDelete(strSourceFilcNoCorrect, strMethodPickFilename)
+                nX9Result = x9qobj.ListDelete(strSourceFileNoCorrect, strMethodPickFilename)
                 ' Without the filtered file there is nothing to correct: the run stops with the
                 ' library's message and turns the buttons back on.
                 If (nX9Result <> 0) Then
@@ -326,7 +323,7 @@ Partial Public Class MainForm
                     Me.Cursor = Cursors.Default
                     T_QualifierStatus.Text = strMessage
                     MessageBox.Show("The Correct All operation experienced the following AX9Lib problem: " + strMessage, "X9.37 Correct All Failed", System.Windows.Forms.MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    g_nActiveOperation = 0
+                    g_nActiveOperation = ACT_NONE
                     CorrectorGo.Enabled = True
                     CorrectorGoAll.Enabled = True
                     QualifierGo.Enabled = True
@@ -335,8 +332,8 @@ Partial Public Class MainForm
                 End If
                 ' The filtered result is read from the working directory and copied into WorkDir.
                 ' That copy becomes the source passed to the corrector.
-                strLookaheadFilename = strOriginalFileDir + "\" + strMethodOriginalFilnam + "_COPY.937"
-                strSourceFilename = strWorkDirNoCorrect + "\" + strMethodOriginalFilnam + "_COPY.937"
+                strLookaheadFilename = strOriginalFileDir + "\" + strMethodOriginalFilename + "_COPY.937"
+                strSourceFilename = strWorkDirNoCorrect + "\" + strMethodOriginalFilename + "_COPY.937"
                 Try
                     My.Computer.FileSystem.DeleteFile(strSourceFilename)
                 Catch ex As Exception
@@ -465,13 +462,13 @@ Partial Public Class MainForm
             ' requires again.
             If (g_nActiveLicenseFlag > 0) Then
                 'need to set a flag that allows the Analysis, Reports, Summaries to work.
-                g_nActiveCorrectorResult = 2
+                g_nActiveCorrectorResult = CORRECT_ALL
                 g_nLastNonConformingCount = 1
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
                 Call CopyResultsFiles()
             Else
-                g_nActiveCorrectorResult = 0
+                g_nActiveCorrectorResult = CORRECT_NONE
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
             End If
@@ -513,14 +510,14 @@ Partial Public Class MainForm
             ElseIf (T_CorrectorDest.Text.Length = 0) Then
                 MessageBox.Show("The destination filename has not been selected", "X9.37 Correct All")
             End If
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             T_QualifierStatus.Text = ""
             T_QualifierStatus.BackColor = System.Drawing.Color.White
             T_QualifierStatus.ForeColor = System.Drawing.Color.Black
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
 
     ''' <summary>

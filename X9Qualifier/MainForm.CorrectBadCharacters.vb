@@ -1,5 +1,4 @@
 Imports System.Runtime.InteropServices
-Imports System.Reflection
 Imports System.IO
 Imports MelsaRia.X9Lib
 
@@ -13,7 +12,6 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub MenuViewICLFormat_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuViewICLFormat.Click
         Dim strcmd As String
-        Dim strParams As String
         Dim strMsg As String
         Dim strAnalysis As String
         Dim nRet As Integer
@@ -27,7 +25,7 @@ Partial Public Class MainForm
             If g_nActiveAnalysisResult = 0 Then
                 MessageBox.Show("There is no recent ICL format analysis to view.", "View Analysis")
             Else
-                If g_nActiveAnalysisResult = 1 Then
+                If g_nActiveAnalysisResult = ACTIVE_ANALYSIS_SOURCE Then
                     strAnalysis = "sourceanalysis.log"
                 Else
                     strAnalysis = "destanalysis.log"
@@ -59,16 +57,16 @@ Partial Public Class MainForm
     Private Function CheckForActivity(ByVal strTitle As String) As Integer
         Dim strMsg As String
         strMsg = ""
-        If g_nActiveOperation = 0 Then Return (0)
-        If (g_nActiveOperation = 1) Then
+        If g_nActiveOperation = ACT_NONE Then Return (0)
+        If (g_nActiveOperation = ACT_QUALIFY) Then
             strMsg = "There is already a qualify operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 2) Then
+        ElseIf (g_nActiveOperation = ACT_CORRECT) Then
             strMsg = "There is already a correction operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 5) Then
+        ElseIf (g_nActiveOperation = ACT_CORRECTMICR) Then
             strMsg = "There is already a MICR correction operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 3) Then
+        ElseIf (g_nActiveOperation = ACT_CONVERT) Then
             strMsg = "There is already a conversion operation in progress. Please cancel or wait for the operation to complete."
-        ElseIf (g_nActiveOperation = 4) Then
+        ElseIf (g_nActiveOperation = ACT_ANALYSIS) Then
             strMsg = "There is already an analysis operation in progress. Please cancel or wait for the operation to complete."
         Else
             strMsg = "There is already an operation in progress. Please cancel or wait for the operation to complete."
@@ -90,23 +88,17 @@ Partial Public Class MainForm
         Dim strMsg As String
         Dim nSizeFileMode As Int32
         Dim nSizeFiledata As Int32
-        Dim nRetCode As Int32
         Dim straResultMessage As String
         Dim strResultTitle As String
         Dim nx9Encoding As Integer
         Dim nx9ByteOrder As Integer
-        Dim strAnNSI As String
-        Dim bOKtoResume As Boolean
         Dim straResultsDir As String
         Dim straWorkingDir As String
         Dim straMICRResultsFile As String
-        Dim strReport As String
         Dim strPickFile As String
         Dim bByteOrderIsMotorola As Boolean
         Dim nLenBadCharReport As Integer
         Dim strBadCharReport As String
-        Dim nConvert As Integer
-        Dim nRepair As Integer
         ' Combo indexes are zero-based and the library codes start at 1, e.g. index 0 gives code
         ' 1. No selection (-1) gives 0.
         nx9Encoding = C_Encoding.SelectedIndex + 1
@@ -131,7 +123,7 @@ Partial Public Class MainForm
         If CheckForActivity("X9.37 Correct Bad Characters") > 0 Then Exit Sub
         ' Set status values to overall result (i.e. good flag and empty message) 
         ' and clear the operation status
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         ' The status box and library progress are reset before any check, so a rejected request
         ' leaves a blank status.
         x9qobj.ProgressStatus = X9ProgressStatus.Go
@@ -257,7 +249,7 @@ Partial Public Class MainForm
             ' Following g_nActiveOperation flag gets set in ComboByteOrder_SelectedIndexChanged when
             ' it is tripped by the display of the status message, so we set here to our current operation
             ' so the conflict check will work as expected (i.e. reject running two qualify concurrently
-            g_nActiveOperation = 2
+            g_nActiveOperation = ACT_CORRECT
             If (VBG.g_ax9resultsDir.Length = 0) Then
                 If (VBG.g_ax9workingDir.Length = 0) Then
                     straResultsDir = System.IO.Path.GetDirectoryName(Me.T_Filename.Text) + "\Images"
@@ -389,7 +381,7 @@ Partial Public Class MainForm
             End If
             ' Clearing the qualifier result means the next correction attempt asks for Test File
             ' to be run first.
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             Me.T_QualifierStatus.Text = ""
@@ -397,14 +389,13 @@ Partial Public Class MainForm
             Me.T_QualifierStatus.ForeColor = System.Drawing.Color.Black
         End If
         ' Reset the operation flag in progress to invite new activity
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
     ''' <summary>
     ''' On right-click, when help is enabled, opens X9QHelp.chm from the startup folder at the
     ''' Correct Bad Characters keyword. Left clicks do nothing here.
     ''' </summary>
     Private Sub CorrectorGoBadChar_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CorrectorGoBadChar.MouseDown
-        Dim nRet As Integer
         Dim strTitle As String
         Dim chmHelp As New System.Windows.Forms.HelpProvider
         Dim strPath As String
@@ -426,7 +417,6 @@ Partial Public Class MainForm
     ''' Same right-click help as above, opened at the Correct MICR keyword.
     ''' </summary>
     Private Sub CorrectMICR_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CorrectorMicrGo.MouseDown
-        Dim nRet As Integer
         Dim strTitle As String
         Dim chmHelp As New System.Windows.Forms.HelpProvider
         Dim strPath As String

@@ -1,8 +1,5 @@
-Imports System.Security.Principal
 Imports System.IO
-Imports System.Text.RegularExpressions
 
-Imports System.Runtime
 Imports System.Runtime.InteropServices
 Imports MelsaRia
 
@@ -46,7 +43,7 @@ Partial Public Class MainForm
         Dim strMessage As String = ""
         Dim strSubMessage As String = ""
         Dim strExt As String = ""
-        Dim a2u As String = ""
+        Dim strSourceFile As String = ""
         Dim strResultFile As String = ""
         Dim strReportFile As String = ""
         Dim strTemp As String = ""
@@ -65,7 +62,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = X9Lib.X9ProgressStatus.Go
         ' An empty source or destination also clears every result flag and the status box. Any
         ' later correction then needs a new qualifier run.
@@ -75,7 +72,7 @@ Partial Public Class MainForm
             ElseIf (T_CorrectMicrDest.Text.Length = 0) Then
                 MessageBox.Show("The destination filename has not been selected", "X9.37 Correct MICR")
             End If
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
@@ -251,7 +248,7 @@ Partial Public Class MainForm
         T_QualifierStatus.Text = strMessage
         T_QualifierStatus.BackColor = Color.White
         T_QualifierStatus.ForeColor = Color.Black
-        a2u = T_Filename.Text
+        strSourceFile = T_Filename.Text
         ' All run buttons stay disabled while the library call blocks, so no second operation can
         ' start. They are enabled again before the return code is examined.
         CorrectorGo.Enabled = False
@@ -260,7 +257,7 @@ Partial Public Class MainForm
         CorrectorGoBadChar.Enabled = False
 
         ' The active operation is nonzero for the length of the run and reset to 0 at the end.
-        g_nActiveOperation = 5
+        g_nActiveOperation = ACT_CORRECTMICR
         g_nLastNonConformingCount = 0
         nErrorloopcount = 0
         x9qobj.RepairImages = False
@@ -303,7 +300,7 @@ Partial Public Class MainForm
         ' is stopped only after MicrCorrection returns.
         x9qobj.StartProgressDialog(Me.Handle, intPtr, "Correct MICR Progress")
         Me.Cursor = Cursors.WaitCursor
-        nIntReturnCode = x9qobj.MicrCorrection(a2u, strFullMICRPickFile)
+        nIntReturnCode = x9qobj.MicrCorrection(strSourceFile, strFullMICRPickFile)
         Me.Cursor = Cursors.Default
         x9qobj.StopProgressDialog()
 
@@ -375,7 +372,7 @@ Partial Public Class MainForm
             g_nActiveAnalysisResult = 0
             Call CopyResultsFiles()
         Else
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
@@ -411,10 +408,10 @@ Partial Public Class MainForm
         End If
 
         If (nErrorloopcount > 0) Then
-            My.Computer.FileSystem.DeleteFile(a2u)
+            My.Computer.FileSystem.DeleteFile(strSourceFile)
             My.Computer.FileSystem.DeleteDirectory(strDetailFile, FileIO.DeleteDirectoryOption.DeleteAllContents)
         End If
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
     End Sub
 
 

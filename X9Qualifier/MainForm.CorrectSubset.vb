@@ -1,7 +1,6 @@
 Option Strict Off
 Option Explicit On
 
-Imports Microsoft.VisualBasic.ApplicationServices
 Imports System.IO
 Imports System.Runtime.InteropServices.Marshal
 
@@ -62,7 +61,7 @@ Partial Public Class MainForm
             Exit Sub
         End If
 
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         x9qobj.ProgressStatus = MelsaRia.X9Lib.X9ProgressStatus.Go
 
         If (T_Filename.Text.Length > 0 And T_CorrectorDest.Text.Length > 0) Then
@@ -181,8 +180,8 @@ Partial Public Class MainForm
             QualifierGo.Enabled = False
             CorrectorGoAll.Enabled = False
             CorrectorGoBadChar.Enabled = False
-            g_nActiveOperation = 2
-            Dim x9qobja As IntPtr
+            g_nActiveOperation = ACT_CORRECT
+            Dim hInstance As IntPtr
             ' The non-correctable check runs only when a pick file is set and the last test
             ' recorded non-conforming items.
             If (VBG.g_PickFile <> "") And (g_nLastNonConformingCount <> 0) Then
@@ -212,7 +211,7 @@ Partial Public Class MainForm
                     x9qobj.GetMessage(nResponse, strResult)
                     T_QualifierStatus.Text = strResult
                     MessageBox.Show("The Correct Subset operation experienced the following AX9Lib problem: " & strResult, "X9.37 Correct Subset Failed", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                    g_nActiveOperation = 0
+                    g_nActiveOperation = ACT_NONE
                     CorrectorGo.Enabled = True
                     QualifierGo.Enabled = True
                     CorrectorGoAll.Enabled = True
@@ -238,11 +237,11 @@ Partial Public Class MainForm
                       "the output file?", MsgBoxStyle.OkCancel, "X9.37 Correct Subset")
                     If (nResponse = 2) Then
                         Cursor = Cursors.Default
-                        g_nActiveCorrectorResult = 0
+                        g_nActiveCorrectorResult = CORRECT_NONE
                         T_QualifierStatus.Text = "Correct Subset operation canceled"
                         T_QualifierStatus.BackColor = Color.White
                         T_QualifierStatus.ForeColor = Color.Black
-                        g_nActiveOperation = 0
+                        g_nActiveOperation = ACT_NONE
                         CorrectorGo.Enabled = True
                         QualifierGo.Enabled = True
                         CorrectorGoAll.Enabled = True
@@ -254,11 +253,11 @@ Partial Public Class MainForm
                 Else
                     nResponse = MsgBox("The input X9.37 file has non-correctable items. Correction not allowed.", MsgBoxStyle.OkOnly, "X9.37 Correct Subset")
                     Cursor = Cursors.Default
-                    g_nActiveCorrectorResult = 0
+                    g_nActiveCorrectorResult = CORRECT_NONE
                     T_QualifierStatus.Text = "Correct Subset operation canceled"
                     T_QualifierStatus.BackColor = Color.White
                     T_QualifierStatus.ForeColor = Color.Black
-                    g_nActiveOperation = 0
+                    g_nActiveOperation = ACT_NONE
                     CorrectorGo.Enabled = True
                     QualifierGo.Enabled = True
                     CorrectorGoAll.Enabled = True
@@ -359,8 +358,8 @@ Partial Public Class MainForm
             nInitObjectRec61and68Settings()
             ' The module handle of this assembly and the form handle go to the library's progress
             ' dialog, which is closed as soon as the conversion returns.
-            x9qobja = GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
-            x9qobj.StartProgressDialog(Me.Handle, CInt(x9qobja), "Correct Subset Progress")
+            hInstance = GetHINSTANCE(System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0))
+            x9qobj.StartProgressDialog(Me.Handle, CInt(hInstance), "Correct Subset Progress")
             Cursor = Cursors.WaitCursor
 
             ' nCorrectAddendum and strOpFilename start as 0 and empty and are read after this
@@ -422,14 +421,14 @@ Partial Public Class MainForm
             ' correction needs a fresh Test File. Results files are copied only with an active
             ' licence.
             If (g_nActiveLicenseFlag > 0) Then
-                g_nActiveCorrectorResult = 1
+                g_nActiveCorrectorResult = CORRECT_SUBSET
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
                 g_nActiveConversionResult = 0
                 g_nActiveAnalysisResult = 0
                 CopyResultsFiles()
             Else
-                g_nActiveCorrectorResult = 0
+                g_nActiveCorrectorResult = CORRECT_NONE
                 g_nActiveQualifierResult = 0
                 g_nActiveCorrectTIFFResult = 0
                 g_nActiveConversionResult = 0
@@ -476,7 +475,7 @@ Partial Public Class MainForm
             ElseIf (T_CorrectorDest.Text.Length = 0) Then
                 MessageBox.Show("The destination filename has not been selected", "X9.37 Correct Subset")
             End If
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
             g_nActiveCorrectTIFFResult = 0
             g_nActiveConversionResult = 0
@@ -486,7 +485,7 @@ Partial Public Class MainForm
             T_QualifierStatus.ForeColor = Color.Black
         End If
         ' Reached on every path that does not exit early, clearing the active-operation marker.
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
 
     End Sub
 End Class

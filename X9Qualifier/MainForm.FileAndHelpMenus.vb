@@ -3,9 +3,7 @@ Option Explicit On
 
 Imports System.Threading
 Imports System.IO
-Imports Microsoft.VisualBasic.FileIO
 Imports Microsoft.Win32
-Imports MelsaRia.X9Lib
 
 Partial Public Class MainForm
     Inherits System.Windows.Forms.Form
@@ -14,7 +12,7 @@ Partial Public Class MainForm
         ' restores viewer gui items that were set to the default value
         Dim Hive As Microsoft.Win32.RegistryKey = Nothing
         Dim varValueData As String = ""
-        Dim g_SplitArray() As String
+        Dim arrSplit() As String
 
         ' Find the X9Viewer directory and filename
         ' set the relative paths
@@ -46,9 +44,9 @@ Partial Public Class MainForm
             Hive.Close()
             ' A quoted program path is the text between the first two quotes: "C:\V\x9viewer.exe"
             ' "%1" yields C:\V\x9viewer.exe. An unquoted command names it in its first word.
-            g_SplitArray = Split(varValueData, Chr(34))
-            If g_SplitArray.Length < 2 Then g_SplitArray = {"", Split(Trim(varValueData), " ")(0)}
-            VBG.g_strX9Viewer = g_SplitArray(1)
+            arrSplit = Split(varValueData, Chr(34))
+            If arrSplit.Length < 2 Then arrSplit = {"", Split(Trim(varValueData), " ")(0)}
+            VBG.g_strX9Viewer = arrSplit(1)
         End If
 
         ' restore the rest of the defaults
@@ -258,8 +256,8 @@ Partial Public Class MainForm
 
     Private Sub MainForm_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim CurrentDirectory As String
-        Dim strTruncation As String
-        Dim strCanonDecoder As String
+        Dim strViewerDir As String
+        Dim strX9CoreDll As String
 
         ' create the application name, set the base title here
         ' the rest will be added when we shell this application
@@ -277,8 +275,8 @@ Partial Public Class MainForm
 
         ' set the preset file name to blank, forces dialog to come up
         ' but it will default to last directory that was used
-        g_nINIFilename = ""
-        g_nINIDirectory = CurrentDirectory
+        g_strINIFilename = ""
+        g_strINIDirectory = CurrentDirectory
 
         CurrentDirectory = Application.StartupPath
         ' strip off the bin part if started in debug.
@@ -300,23 +298,23 @@ Partial Public Class MainForm
         ' Record the path for x9viewer
         ' if the ucdAnalysis app is in the same directory, it can be run via process
         ' shell command line
-        strTruncation = IO.Path.GetDirectoryName(VBG.g_strX9Viewer)
-        strCanonDecoder = My.Computer.FileSystem.CombinePath(strTruncation, "x9core.dll")
+        strViewerDir = IO.Path.GetDirectoryName(VBG.g_strX9Viewer)
+        strX9CoreDll = My.Computer.FileSystem.CombinePath(strViewerDir, "x9core.dll")
 
         ' default is to use the command line call method to execute the external app
         ' if the required files exist, then use the native calling sequence
         g_nUCDAnalysis_UseCommandLine = 1
 
         Try
-            If (System.IO.File.Exists(strCanonDecoder) = True) Then
+            If (System.IO.File.Exists(strX9CoreDll) = True) Then
                 g_nUCDAnalysis_UseCommandLine = 0
             End If
         Catch
             ' eat the exception.
         End Try
 
-        ' The presets list is built last, after g_nINIDirectory holds its startup value.
-        g_PresetsList = New PresetsList("X9Qualifier", g_nINIDirectory, MenuQPresets, 9)
+        ' The presets list is built last, after g_strINIDirectory holds its startup value.
+        g_PresetsList = New PresetsList("X9Qualifier", g_strINIDirectory, MenuQPresets, 9)
     End Sub
 
     Private Sub g_PresetsList_LoadPresetsFile(ByVal file_name As String) Handles g_PresetsList.LoadPresetsFile
@@ -366,8 +364,8 @@ Partial Public Class MainForm
         End If
 
         ' ask the user for the filename and load the settings from the file
-        g_LoadPresetDialog.FileName = g_nINIFilename
-        g_LoadPresetDialog.InitialDirectory = g_nINIDirectory
+        g_LoadPresetDialog.FileName = g_strINIFilename
+        g_LoadPresetDialog.InitialDirectory = g_strINIDirectory
         g_LoadPresetDialog.Title = "Load Custom Presets File"
         g_LoadPresetDialog.Filter = "QPR Files|*.QPR|All Files|*.*"
 
@@ -379,15 +377,15 @@ Partial Public Class MainForm
         Else
             ' clear the file name and dir, then exit the load
             ' this forces a file dropdown screen for all operations.. desired
-            g_nINIFilename = ""
+            g_strINIFilename = ""
             Exit Sub
         End If
         ' ShowDialog does not change InitialDirectory, so this reads back the folder set before
-        ' the dialog. The chosen file's folder is held only in g_nINIFilename.
-        g_nINIDirectory = g_LoadPresetDialog.InitialDirectory
+        ' the dialog. The chosen file's folder is held only in g_strINIFilename.
+        g_strINIDirectory = g_LoadPresetDialog.InitialDirectory
 
         ' save the filename in a global INI dir an name struct, then we are done here
-        g_nINIFilename = restorestring
+        g_strINIFilename = restorestring
 
         ' 30 may 2006 clear the old qualifier and corrector results
         '            note that the correct results flag is not changed 
@@ -396,7 +394,7 @@ Partial Public Class MainForm
         ' c said result code is 0 for running
         ' correctresults is 0 for the next step (2nd pass)
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         T_QualifierStatus.Text = ""
         T_QualifierStatus.BackColor = Color.White
@@ -601,8 +599,8 @@ Partial Public Class MainForm
         Enable_UserInterfaceOptions()
 
         ' get the q config ini filename to save the data structures into
-        g_SavePresetDialog.FileName = g_nINIFilename
-        g_SavePresetDialog.InitialDirectory = g_nINIDirectory
+        g_SavePresetDialog.FileName = g_strINIFilename
+        g_SavePresetDialog.InitialDirectory = g_strINIDirectory
         ' The dialog accepts a new file name and asks before replacing an existing one.
         g_SavePresetDialog.CheckFileExists = False
         g_SavePresetDialog.OverwritePrompt = True
@@ -617,15 +615,15 @@ Partial Public Class MainForm
         Else
             ' clear the file name and dir, then exit the load
             ' this forces a file dropdown screen for all operations.. desired
-            g_nINIFilename = ""
+            g_strINIFilename = ""
             Exit Sub
         End If
         ' ShowDialog does not change InitialDirectory, so this keeps the folder set before the
         ' dialog rather than the folder of the saved file.
-        g_nINIDirectory = g_SavePresetDialog.InitialDirectory
+        g_strINIDirectory = g_SavePresetDialog.InitialDirectory
 
         ' save the filename in a global INI dir an name struct, then we are done here
-        g_nINIFilename = restorestring
+        g_strINIFilename = restorestring
 
         ' 30 may 2006 clear the old qualifier and corrector results
         '            note that the correct results flag is not changed 
@@ -634,7 +632,7 @@ Partial Public Class MainForm
         ' c said result code is 0 for running
         ' correctresults is 0 for the next step (2nd pass)
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         T_QualifierStatus.Text = ""
         T_QualifierStatus.BackColor = Color.White
@@ -650,7 +648,7 @@ Partial Public Class MainForm
             strErrorMessage = String.Format("There was a problem saving the presets file: ")
             strErrorMessage = strErrorMessage + restorestring
             MessageBox.Show(strErrorMessage, "X9 Qualifier Save Custom Presets Error")
-            ' On failure, the title and recent list are untouched, but g_nINIFilename already
+            ' On failure, the title and recent list are untouched, but g_strINIFilename already
             ' names the failed file.
             Exit Sub
         End If

@@ -1,9 +1,6 @@
 Option Strict Off
 Option Explicit On
 Imports Microsoft.VisualBasic.ControlChars
-Imports System
-Imports LicenseManagement
-Imports x9Core.X9Globals
 
 Partial Public Class MainForm
 	Inherits System.Windows.Forms.Form
@@ -44,7 +41,7 @@ Partial Public Class MainForm
         Me.T_QualifierStatus.ForeColor = Color.Black          '  Change color of the status box to black
         ' Every load resets all five active result codes to 0. Reloading settings therefore
         ' discards the outcome of any earlier run held in these globals.
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveQualifierResult = 0
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0

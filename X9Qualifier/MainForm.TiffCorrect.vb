@@ -1,8 +1,5 @@
 Imports MelsaRia.X9Lib
-Imports MelsaRia.Ax9LibNet
 Imports System.IO
-Imports Microsoft.Office.Interop
-Imports Ax9LibNet.AxAx9LibNet
 
 Partial Public Class MainForm
 
@@ -53,9 +50,9 @@ Partial Public Class MainForm
 
         ' This is cleared only once CheckForActivity reports nothing running, so an operation
         ' already in progress is not reset here.
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         ' Clear the Qualifier progress bar:
-        CType(x9qobj, IX9Lib).ProgressStatus = CType(0, X9ProgressStatus)
+        x9qobj.ProgressStatus = CType(0, X9ProgressStatus)
 
         ' With either field empty, the result flags and the status box are reset.
         ' g_nActiveCorrectTIFFResult 0 makes both view methods return at once.
@@ -69,9 +66,9 @@ Partial Public Class MainForm
             T_QualifierStatus.Text = ""
             T_QualifierStatus.BackColor = Color.White
             T_QualifierStatus.ForeColor = Color.Black
-            g_nActiveCorrectorResult = 0
+            g_nActiveCorrectorResult = CORRECT_NONE
             g_nActiveQualifierResult = 0
-            g_nActiveOperation = 0
+            g_nActiveOperation = ACT_NONE
             TIFFCorrectFiles.Enabled = True
             Exit Sub
         End If
@@ -176,7 +173,7 @@ Partial Public Class MainForm
         ' Operation 3 marks this run as active. The button stays disabled until the end, so the
         ' DoEvents calls in the loop cannot start a second run. Setting g_nTIFFCorrectDirEnable to
         ' 0 during a folder run ends the loop with -2.
-        g_nActiveOperation = 3
+        g_nActiveOperation = ACT_CONVERT
         TIFFCorrectFiles.Enabled = False
         g_nTIFFCorrectDirEnable = 1
         ' A source base of "*" or an extension of ".*" selects the folder branch. There, only the
@@ -344,9 +341,9 @@ Partial Public Class MainForm
         ' Result flag 1 lets the view methods run. It is also set after failures and stops, so
         ' viewing depends on the files on disk, not on success.
         g_nActiveCorrectTIFFResult = 1
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveQualifierResult = 0
-        g_nActiveOperation = 0
+        g_nActiveOperation = ACT_NONE
         TIFFCorrectFiles.Enabled = True
 
     End Sub
@@ -425,7 +422,7 @@ Partial Public Class MainForm
         ' g_nActiveCorrectTIFFResult, so the view methods stay enabled. Picking a destination
         ' clears that flag as well.
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         ' Make sure the foreground color is black
         T_QualifierStatus.Text = ""
         T_QualifierStatus.BackColor = Color.White
@@ -488,7 +485,7 @@ Partial Public Class MainForm
         End If
 
         g_nActiveQualifierResult = 0
-        g_nActiveCorrectorResult = 0
+        g_nActiveCorrectorResult = CORRECT_NONE
         g_nActiveCorrectTIFFResult = 0
         g_nActiveConversionResult = 0
         g_nActiveAnalysisResult = 0
@@ -536,8 +533,8 @@ Partial Public Class MainForm
                 gstrTIFFCorrectorImageViewCommand = "rundll32.exe C:\WINDOWS\System32\shimgvw.dll,ImageView_Fullscreen " + T_TIFFCorrectorSource.Text
 
                 ShowErrorMessage = "Now calling the TIFF file viewer using the following options" & vbCrLf
-                CType(x9qobj, IX9Lib).LogMessage(ShowErrorMessage)
-                CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                x9qobj.LogMessage(ShowErrorMessage)
+                x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
 
                 Try
                     ' Show the image
@@ -547,8 +544,8 @@ Partial Public Class MainForm
                     ' argument.
                     gstrTIFFCorrectorImageViewCommand = """" & "MSPAINT.EXE" & """ """ + T_TIFFCorrectorSource.Text & """"
                     ShowErrorMessage = "Now calling MSPaint using the following options" & vbCrLf
-                    CType(x9qobj, IX9Lib).LogMessage(ShowErrorMessage)
-                    CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                    x9qobj.LogMessage(ShowErrorMessage)
+                    x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
                     Try
                         RetValue = Shell(gstrTIFFCorrectorImageViewCommand, AppWinStyle.NormalFocus)
                     Catch exception2 As Exception
@@ -632,8 +629,8 @@ Partial Public Class MainForm
                 ' Create the view command -- Linking in the image viewing commandline:
                 gstrTIFFCorrectorImageViewCommand = "rundll32.exe C:\WINDOWS\System32\shimgvw.dll,ImageView_Fullscreen " + strCorrectTIFFDestinationFileName
                 msg = "Now calling the TIFF file viewer using the following options" & vbCrLf
-                CType(x9qobj, IX9Lib).LogMessage(msg)
-                CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                x9qobj.LogMessage(msg)
+                x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
 
                 Try
                     ' Show the image
@@ -641,8 +638,8 @@ Partial Public Class MainForm
                 Catch exception1 As Exception
                     gstrTIFFCorrectorImageViewCommand = """" & "MSPAINT.EXE" & """ """ + strCorrectTIFFDestinationFileName + """"
                     msg = "Now calling MSPaint using the following options" & vbCrLf
-                    CType(x9qobj, IX9Lib).LogMessage(msg)
-                    CType(x9qobj, IX9Lib).LogMessage(gstrTIFFCorrectorImageViewCommand)
+                    x9qobj.LogMessage(msg)
+                    x9qobj.LogMessage(gstrTIFFCorrectorImageViewCommand)
                     Try
                         RetValue = Shell(gstrTIFFCorrectorImageViewCommand, AppWinStyle.NormalFocus)
                     Catch exception2 As Exception

@@ -1,6 +1,3 @@
-Imports MelsaRia.X9Lib.X9Constants
-Imports System.io
-Imports MelsaRia.x9Ibex20
 Imports System.Runtime.InteropServices
 
 Partial Public Class MainForm
@@ -159,10 +156,9 @@ Partial Public Class MainForm
     Private g_sfdSelectCorrectorDialog As SaveFileDialog
     Private g_sfdSelectCorrectorMicrDialog As SaveFileDialog
     ''' <summary>
-    ''' Both names are String. The As clause applies to every name in the list, whatever the n
-    ''' prefix suggests.
+    ''' Both names are String. The As clause applies to every name in the list.
     ''' </summary>
-    Private g_nINIDirectory, g_nINIFilename As String
+    Private g_strINIDirectory, g_strINIFilename As String
     Private g_SavePresetDialog As SaveFileDialog
     Private g_LoadPresetDialog As OpenFileDialog
     Private g_ofdTIFFCorrectSelectSource As OpenFileDialog
