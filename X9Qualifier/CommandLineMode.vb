@@ -224,7 +224,7 @@ Class CommandLineMode
         Dim secondaryreport As String = ""
         Dim secondarycount As Integer
 
-        Dim connecttoextras As Integer
+        Dim secondaryreportlength As Integer
 
         Dim outputfile As String
         Dim logfilepath As String
@@ -969,7 +969,7 @@ Class CommandLineMode
             actionsource = "Completed successfully."
             Select Case accessfunction
                 Case "CorrectFile" 'This is for the CorrectFile Function for VB
-                    secondaryfunction = Me.x9qobj.ConvertFrom937Ex(InputFilePath, CType(encode, MelsaRia.X9Lib.X9CharType), CType(bytesex, MelsaRia.X9Lib.X9ByteOrder), CType(CInt(tiffbytesex), MelsaRia.X9Lib.X9ByteOrder), CBool(intconvertimgs), CBool(convoption), Me.cl_T_SetInputData, secondaryreport, connecttoextras)
+                    secondaryfunction = Me.x9qobj.ConvertFrom937Ex(InputFilePath, CType(encode, MelsaRia.X9Lib.X9CharType), CType(bytesex, MelsaRia.X9Lib.X9ByteOrder), CType(CInt(tiffbytesex), MelsaRia.X9Lib.X9ByteOrder), CBool(intconvertimgs), CBool(convoption), Me.cl_T_SetInputData, secondaryreport, secondaryreportlength)
                     ' Any non-zero return counts as failure, because CBool is True for every
                     ' non-zero value.
                     If CBool(secondaryfunction) = False Then
@@ -1092,7 +1092,7 @@ Class CommandLineMode
                     ' repaircount and secondarycount are passed by the caller's variables.
                     ' secondarycount comes back as the number of problems found and drives the
                     ' pass/fail decision below.
-                    secondaryfunction = Me.x9qobj.TestExchangeReadyEx(InputFilePath, repaircount, testflags, encodeflag, secondarycount, secondaryreport, connecttoextras)
+                    secondaryfunction = Me.x9qobj.TestExchangeReadyEx(InputFilePath, repaircount, testflags, encodeflag, secondarycount, secondaryreport, secondaryreportlength)
                     If secondaryfunction = 0 Then
                         actionsource = "Pass - "
                         actionsource = actionsource & "TestFile Report" & vbCrLf
@@ -1260,7 +1260,7 @@ Class CommandLineMode
                     testflags = 0
                     testflags = testflags + TTP_DECOMPRESSION
                     testflags = testflags + TTP_MICRMISMATCH
-                    secondaryfunction = Me.x9qobj.TestExchangeReadyEx(InputFilePath, repaircount, testflags, encodeflag, secondarycount, secondaryreport, connecttoextras)
+                    secondaryfunction = Me.x9qobj.TestExchangeReadyEx(InputFilePath, repaircount, testflags, encodeflag, secondarycount, secondaryreport, secondaryreportlength)
                     If secondaryfunction = 0 Or secondaryfunction = 132 Or secondaryfunction = 138 Or secondaryfunction = 150 Or secondaryfunction = 151 Then
                         ' The pick file is copied to <pick>.txt for MicrCorrection. CopyFile
                         ' without an overwrite flag throws when the target exists, so any old copy

@@ -206,13 +206,11 @@ Partial Public Class MainForm
         Dim ax9workingDir As String
         ax9workingDir = VBG.g_ax9workingDir
         If ax9workingDir.Length > 0 Then
-            Dim irddir As String
-            irddir = ax9workingDir
-            If Directory.Exists(irddir) = False Then
+            If Directory.Exists(ax9workingDir) = False Then
                 Try
                     ' Any failure to create the folder is reported as a missing directory and ends
                     ' the run before any test state changes.
-                    Directory.CreateDirectory(irddir)
+                    Directory.CreateDirectory(ax9workingDir)
                 Catch
                     ReportStatusText = String.Format("The working directory specified does not exist. Reenter a new value in the Files Setup tab and try again.")
                     MessageBox.Show(ReportStatusText, "X9.37 QA Test", System.Windows.Forms.MessageBoxButtons.OK, System.Windows.Forms.MessageBoxIcon.Exclamation)
