@@ -216,11 +216,7 @@ Class CommandLineMode
         Dim InputAuxFilePath As String
         Dim InputDestinationFilePath As String = ""
 
-        Dim primaryfunction As Integer
-        Dim primarycompletions As Integer
         Dim secondaryfunction As Integer
-        Dim secondarycompletions As Integer
-        Dim returncode As Integer
         Dim secondaryreport As String = ""
         Dim secondarycount As Integer
 
@@ -234,7 +230,6 @@ Class CommandLineMode
 
         Dim testflags As Integer
         Dim encodeflag As Integer
-        Dim ternarystatus As Integer
 
         Dim nUp As Integer
 
@@ -253,7 +248,6 @@ Class CommandLineMode
         Dim filestubpathandname As String
         Dim datestamp As String = ""
         Dim timestamp As String = ""
-        Dim lineData As String
 
         Dim defDimMinWidth As Double
         Dim defDimMaxWidth As Double
@@ -299,8 +293,6 @@ Class CommandLineMode
         Dim intBackSpotDensity As Integer
 
         Dim convoption As Integer
-        Dim imageRepairCount As Integer
-        Dim imageRepairs As Integer
         Dim repaircount As Integer
 
         Dim versionmajor As Integer
@@ -328,9 +320,7 @@ Class CommandLineMode
         outputfile = arglist1.GetValue(1)
         InputAuxFilePath = ""
         repaircount = 0
-        imageRepairCount = 0
         nUp = 0
-        imageRepairs = 0
         convresultsdir = False
         convworkingdir = False
         dimCheckDisabled = False
@@ -727,16 +717,10 @@ Class CommandLineMode
             Call System.Environment.Exit(5000)
         End If
 
-        primaryfunction = 0
         icommandcount = 0
         secondaryfunction = 0
-        primarycompletions = 0
-        secondarycompletions = 0
         deletecountr = 0
         deletecountrf = 0
-        lineData = ""
-        ternarystatus = 0
-        returncode = 0
 
         ' Any encoding text other than the exact "EBCDIC" selects 2. The same holds for byte order
         ' with "Intel".

@@ -19,7 +19,6 @@ Partial Public Class MainForm
         Dim strX9qExe As String = ""
         Dim nErrorCount As Integer = 0
         Dim nResult As Integer = 0
-        Dim nNowTime As Long = 0
         Dim nChecks As Integer = 0
         Dim nConverted As Integer = 0
         Dim nSource0Type As Integer = 0
@@ -622,7 +621,6 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub QualifierGo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles QualifierGo.MouseDown
 
-        Dim strResult As String = ""
         Dim strApplicationStartupPath As String = ""
         Dim hpControlHelp As HelpProvider = New HelpProvider
 
@@ -642,7 +640,6 @@ Partial Public Class MainForm
 
     Private Sub CorrectorGo_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CorrectorGo.MouseDown
 
-        Dim strResult As String = ""
         Dim strApplicationStartupPath As String = ""
         Dim hpControlHelp As HelpProvider = New HelpProvider
 
@@ -660,7 +657,6 @@ Partial Public Class MainForm
 
     Private Sub CorrectorGoAll_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles CorrectorGoAll.MouseDown
 
-        Dim strResult As String = ""
         Dim strApplicationStartupPath As String = ""
         Dim hpControlHelp As HelpProvider = New HelpProvider
 
@@ -678,7 +674,6 @@ Partial Public Class MainForm
 
     Private Sub B_ConvertToUCD_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles B_ConvertToUCD.MouseDown
 
-        Dim strResult As String = ""
         Dim strApplicationStartupPath As String = ""
         Dim hpControlHelp As HelpProvider = New HelpProvider
 
@@ -699,7 +694,6 @@ Partial Public Class MainForm
     ''' </summary>
     Private Sub B_AnalyzeSource_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles B_AnalyzeSource.MouseDown
 
-        Dim strResult As String = ""
         Dim strApplicationStartupPath As String = ""
         Dim hpControlHelp As HelpProvider = New HelpProvider
 
@@ -717,7 +711,6 @@ Partial Public Class MainForm
 
     Private Sub B_AnalyzeDestination_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles B_AnalyzeDestination.MouseDown
 
-        Dim strResult As String = ""
         Dim strApplicationStartupPath As String = ""
         Dim hpControlHelp As HelpProvider = New HelpProvider
 
@@ -735,7 +728,6 @@ Partial Public Class MainForm
 
     Private Sub TIFFCorrectFiles_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles TIFFCorrectFiles.MouseDown
 
-        Dim strResult As String = ""
         Dim strApplicationStartupPath As String = ""
         Dim hpControlHelp As HelpProvider = New HelpProvider
 

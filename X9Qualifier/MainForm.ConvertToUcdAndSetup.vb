@@ -22,7 +22,6 @@ Partial Public Class MainForm
         Dim strMess As String
         Dim strLastDigitMess As String
 
-        Dim nRawTextCount As Integer
 
         Dim nResult As Integer
         Dim bTIFFByteOrder As Boolean
@@ -30,7 +29,6 @@ Partial Public Class MainForm
 
         Dim nSummaryCount As Integer
         Dim strSummary As String
-        Dim strSummaryFile As String
 
         Dim strExtension As String
 
@@ -39,8 +37,6 @@ Partial Public Class MainForm
 
         nSummaryCount = 0
         strSummary = ""
-        strSummaryFile = ""
-        nRawTextCount = 0
 
         ' Returns while another operation is reported active, before any result flag is cleared.
         If CheckForActivity("Convert to UCD") > 0 Then
@@ -382,7 +378,6 @@ Partial Public Class MainForm
         Dim strMess As String
 
         Dim strWorkingDirectory As String
-        Dim strNewWorkingDirectory As String
         Dim strNewTempDir As String
 
         Dim strApplicationDataDirectory As String
@@ -392,7 +387,6 @@ Partial Public Class MainForm
         '| The filename is still unidentified. Let's try to make one. |
         '+=============================================================+
         strWorkingDirectory = ""
-        strNewWorkingDirectory = ""
         nResult = 0
         strApplicationDataDirectory = ""
         nWorkingDirectoryLength = 0
@@ -457,11 +451,9 @@ Partial Public Class MainForm
         Dim strFilename As String
 
         Dim nResult As Integer
-        Dim nResult1 As Integer
 
         Dim strTempDir As String
         Dim strWorkingDirectory As String
-        Dim strNewWorkingDirectory As String
         Dim strNewTempDir As String
         Dim strApplicationDataDirectory As String
 
@@ -471,8 +463,6 @@ Partial Public Class MainForm
         '+=============================================================+
         strFilename = ""
         strWorkingDirectory = ""
-        strNewWorkingDirectory = ""
-        nResult1 = 0
         nResult = 0
         strApplicationDataDirectory = ""
         nWorkingDirectoryLength = 0

@@ -82,19 +82,13 @@ Partial Public Class MainForm
     Private Sub CorrectorGoBadChar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CorrectorGoBadChar.Click
         Dim nx9CorrectCode As Integer
         Dim strSrcFile As String
-        Dim strDestFile As String
         Dim strFileExtension As String
-        Dim strMICRfile As String
         Dim strMsg As String
-        Dim nSizeFileMode As Int32
-        Dim nSizeFiledata As Int32
         Dim straResultMessage As String
-        Dim strResultTitle As String
         Dim nx9Encoding As Integer
         Dim nx9ByteOrder As Integer
         Dim straResultsDir As String
         Dim straWorkingDir As String
-        Dim straMICRResultsFile As String
         Dim strPickFile As String
         Dim bByteOrderIsMotorola As Boolean
         Dim nLenBadCharReport As Integer
@@ -108,16 +102,10 @@ Partial Public Class MainForm
         nLenBadCharReport = 0
         strBadCharReport = ""
         straResultMessage = ""
-        strResultTitle = ""
         strFileExtension = ""
         strSrcFile = ""
-        strDestFile = ""
-        strMICRfile = ""
-        straMICRResultsFile = ""
         strMsg = ""
         nx9CorrectCode = 0
-        nSizeFileMode = 0
-        nSizeFiledata = 0
 
         ' Cause an early exit on on this command because there's already a qualify in progress
         If CheckForActivity("X9.37 Correct Bad Characters") > 0 Then Exit Sub

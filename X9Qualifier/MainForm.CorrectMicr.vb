@@ -38,17 +38,12 @@ Partial Public Class MainForm
         Dim nByteOrder As Int32 = C_ByteOrder.SelectedIndex + 1
         Dim nTIFFOrder As Boolean = C_TIFFByteOrder.SelectedIndex = 1
 
-        Dim nFcErrors As Int32 = 0
         Dim strResults As String = ""
         Dim strMessage As String = ""
         Dim strSubMessage As String = ""
         Dim strExt As String = ""
         Dim strSourceFile As String = ""
-        Dim strResultFile As String = ""
-        Dim strReportFile As String = ""
         Dim strTemp As String = ""
-        Dim strDestCorrectMicrFilename As String = ""
-        Dim strPickFile As String = ""
         Dim strFullMICRPickFile As String = ""
         Dim strDetailFile As String = ""
         Dim strWorkingDir As String = ""

@@ -324,11 +324,7 @@ Partial Public Class MainForm
     Private Sub MenuLoadSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuLoadSettings.Click
         '17 april 2006: copied code to load and save a q preset profile from x9utility.
         Dim SourceFilename As String
-        Dim ResultsFilename As String
         Dim CorrectorFilename As String
-        Dim CorrectorResultsFilename As String
-        Dim UCDSourceName As String
-        Dim UCDDestinationName As String
 
         Dim BadSourceFilename As String
 
@@ -346,10 +342,6 @@ Partial Public Class MainForm
 
         SourceFilename = ""
         CorrectorFilename = ""
-        CorrectorResultsFilename = ""
-        ResultsFilename = ""
-        UCDSourceName = ""
-        UCDDestinationName = ""
 
         BadSourceFilename = ""
 
@@ -406,10 +398,7 @@ Partial Public Class MainForm
     Private Sub LoadPresets(strFilename As String)
         '17 april 2006: copied code to load and save a q preset profile from x9utility.
         Dim SourceFilename As String
-        Dim ResultsFilename As String
         Dim CorrectorFilename As String
-        Dim CorrectorResultsFilename As String
-        Dim UCDSourceName As String
 
         Dim BadSourceFilename As String
         Dim BadCorrectorFilename As String
@@ -433,9 +422,6 @@ Partial Public Class MainForm
 
         SourceFilename = ""
         CorrectorFilename = ""
-        CorrectorResultsFilename = ""
-        ResultsFilename = ""
-        UCDSourceName = ""
 
         BadSourceFilename = ""
         BadCorrectorFilename = ""
@@ -538,11 +524,7 @@ Partial Public Class MainForm
     Private Sub MenuSaveSettings_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuSaveSettings.Click
         '17 april 2006: copied code to load and save a q preset profile from x9utility.
         Dim SourceFilename As String
-        Dim ResultsFilename As String
         Dim CorrectorFilename As String
-        Dim CorrectorResultsFilename As String
-        Dim UCDSourceName As String
-        Dim UCDDestinationName As String
 
         Dim BadSourceFilename As String
 
@@ -560,10 +542,6 @@ Partial Public Class MainForm
 
         SourceFilename = ""
         CorrectorFilename = ""
-        CorrectorResultsFilename = ""
-        ResultsFilename = ""
-        UCDSourceName = ""
-        UCDDestinationName = ""
 
         BadSourceFilename = ""
 

@@ -24,14 +24,8 @@ Partial Public Class MainForm
         Dim strCorrectorDest As String = ""
         Dim nDestLength As Integer = 0
         Dim nReturnValue As Integer = 0
-        Dim nExtensionLen As Integer = 0
-        Dim TIFFProgressCount As Double = 0
-        Dim ScanProgressCount As Double = 0
-        Dim LearnProgressCount As Double = 0
-        Dim PatchProgressCount As Double = 0
         Dim FileProgressCount As Integer = 0
         Dim extCheck As Integer = 0
-        Dim fileCount As Integer = 0
         Dim nFailedValue As Integer = 0
 
         Dim doConvert As String = ""
