@@ -1684,7 +1684,7 @@ Class CommandLineMode
     Public Function cleanageddata(ByVal appdatapath As String) As Integer
 
         Dim deletecount As Integer = 0
-        Dim deletecount1 As Integer = 0
+        Dim dirdeletecount As Integer = 0
 
         cleanageddata = 0
         If Not IO.Directory.Exists(appdatapath) Then
@@ -1720,12 +1720,12 @@ Class CommandLineMode
                     ' Deletes recursively, including any files that were kept above because they
                     ' were newer.
                     System.IO.Directory.Delete(dire, True)
-                    deletecount1 = deletecount1 + 1
+                    dirdeletecount = dirdeletecount + 1
                 Catch ex As Exception
                 End Try
             End If
         Next
-        cleanageddata = deletecount + deletecount1
+        cleanageddata = deletecount + dirdeletecount
         Return cleanageddata
     End Function
 End Class
